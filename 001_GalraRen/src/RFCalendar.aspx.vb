@@ -132,7 +132,7 @@ Public Class RFCalendar
     Protected WithEvents cmdSetEvents As System.Data.SqlClient.SqlCommand
     Protected WithEvents cmdDelEvent As System.Data.SqlClient.SqlCommand
     Protected WithEvents DsEvents1 As GalraRen.dsEvents
-    Protected WithEvents AddEvent1 As GalraRen.RFCAddEvent
+    Protected WithEvents AddEvent1 As GalraRen.AddEvent
     Protected WithEvents daAllEvents As System.Data.SqlClient.SqlDataAdapter
     Protected WithEvents cmdAllEvents As System.Data.SqlClient.SqlCommand
     Protected WithEvents DsAllEvents1 As GalraRen.dsAllEvents
