@@ -79,7 +79,7 @@ start_services() { # fresh|keep
     start_background sqlserver dotnet "$ROOT/stubs/SqlServer/bin/Release/net10.0/SqlServer.dll"
     wait_port 1433 "SQL Server stand-in" || return 1
   fi
-  start_background smtp /usr/bin/python3 -m aiosmtpd -n -l 127.0.0.1:25
+  start_background smtp /usr/bin/python3 -u -m aiosmtpd -n -l 127.0.0.1:25
   wait_port 25 "mail sink" || return 1
   start_background fastcgi fastcgi-mono-server4 --socket=tcp:127.0.0.1:9000 \
     --applications=/:"$ROOT/001_GalraRen/src/",/Tourny:"$ROOT/004_Tournamant/src/"

@@ -39,7 +39,7 @@ Public Class changePassword1
         'Put user code to initialize the page here
     End Sub
 
-    Private Sub btnLogin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Protected Sub btnLogin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim ObjDataReader As SqlDataReader
         Dim MySqlCommand As SqlCommand
         Dim cnstring As String

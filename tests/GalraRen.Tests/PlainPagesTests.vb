@@ -8,16 +8,16 @@ Public Class PlainPagesTests
     <InlineData("Stats1.aspx", "Stats")>
     <InlineData("school/school.aspx", "School")>
     Public Sub PlainPageOpens(url As String, heading As String)
-        Dim site As New Site()
-        Assert.Contains("<h1>" & heading & "</h1>", site.GetPage(url))
-        Assert.Equal(Net.HttpStatusCode.OK, site.Status)
+        Dim browser As New Site()
+        Assert.Contains("<h1>" & heading & "</h1>", browser.GetPage(url))
+        Assert.Equal(Net.HttpStatusCode.OK, browser.Status)
     End Sub
 
     <Fact>
     Public Sub LogoutDropsTheSessionAndGoesToTheDefaultPage()
-        Dim site As New Site(followRedirects:=False)
-        site.GetPage("admins/default.aspx?action=logout")
-        Assert.Equal(Net.HttpStatusCode.Redirect, site.Status)
-        Assert.Equal("/admins/default.aspx", site.Location)
+        Dim browser As New Site(followRedirects:=False)
+        browser.GetPage("admins/default.aspx?action=logout")
+        Assert.Equal(Net.HttpStatusCode.Redirect, browser.Status)
+        Assert.Equal("/admins/default.aspx", browser.Location)
     End Sub
 End Class

@@ -46,6 +46,41 @@ Public Class Site
         Return Post(all)
     End Function
 
+    ''' <summary>Posts the last page's form as multipart data with the given fields and files (field name, file name, content).</summary>
+    Public Function Upload(fields As IDictionary(Of String, String), files As IEnumerable(Of Tuple(Of String, String, Byte()))) As String
+        Dim content As New MultipartFormDataContent()
+        For Each m As Match In Regex.Matches(LastPage, "<input[^>]*type=""hidden""[^>]*>", RegexOptions.IgnoreCase)
+            Dim name = Regex.Match(m.Value, "name=""([^""]*)""").Groups(1).Value
+            If Not fields.ContainsKey(name) Then content.Add(New StringContent(WebUtility.HtmlDecode(Regex.Match(m.Value, "value=""([^""]*)""").Groups(1).Value)), name)
+        Next
+        For Each kv In fields
+            content.Add(New StringContent(kv.Value), kv.Key)
+        Next
+        For Each f In files
+            content.Add(New ByteArrayContent(f.Item3), f.Item1, f.Item2)
+        Next
+        Return Keep(client.PostAsync(LastUrl, content).Result)
+    End Function
+
+    ''' <summary>Runs SQL on the site's database through the mariadb client and returns what it prints (tab-separated rows).</summary>
+    Public Shared Function Sql(statement As String) As String
+        Dim socket = IO.Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "..", ".run", "mysqld.sock")
+        Dim info As New Diagnostics.ProcessStartInfo("mariadb", {"--socket=" & socket, "-uroot", "-N", "-B", "galraren", "-e", statement}) With {.RedirectStandardOutput = True}
+        Using p = Diagnostics.Process.Start(info)
+            Dim output = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return output
+        End Using
+    End Function
+
+    ''' <summary>What the mail sink printed so far: every message the site sent.</summary>
+    Public Shared Function MailLog() As String
+        Dim path = IO.Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "..", ".run", "smtp.log")
+        Using reader As New IO.StreamReader(New IO.FileStream(path, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite))
+            Return reader.ReadToEnd()
+        End Using
+    End Function
+
     Private Function Keep(response As HttpResponseMessage) As String
         LastUrl = If(response.RequestMessage.RequestUri.PathAndQuery, "/")
         LastPage = response.Content.ReadAsStringAsync().Result

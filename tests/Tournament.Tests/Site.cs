@@ -38,6 +38,21 @@ public class Site
         return Post(all);
     }
 
+    /// <summary>Posts the last page's form as multipart data with the given fields and files (field name, file name, content).</summary>
+    public string Upload(IDictionary<string, string> fields, params (string field, string name, byte[] data)[] files)
+    {
+        var content = new MultipartFormDataContent();
+        foreach (Match m in Regex.Matches(LastPage, "<input[^>]*type=\"hidden\"[^>]*>", RegexOptions.IgnoreCase))
+        {
+            var name = Regex.Match(m.Value, "name=\"([^\"]*)\"").Groups[1].Value;
+            if (!fields.ContainsKey(name))
+                content.Add(new StringContent(WebUtility.HtmlDecode(Regex.Match(m.Value, "value=\"([^\"]*)\"").Groups[1].Value)), name);
+        }
+        foreach (var kv in fields) content.Add(new StringContent(kv.Value), kv.Key);
+        foreach (var f in files) content.Add(new ByteArrayContent(f.data), f.field, f.name);
+        return Keep(client.PostAsync(LastUrl, content).Result);
+    }
+
     string Keep(HttpResponseMessage response)
     {
         LastUrl = response.RequestMessage.RequestUri.PathAndQuery;
