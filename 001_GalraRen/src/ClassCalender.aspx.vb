@@ -260,7 +260,7 @@ Public Class ClassCalender
     End Sub
 
     Private Sub ECalender_VisibleMonthChanged(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.MonthChangedEventArgs) Handles ECalender.VisibleMonthChanged
-        ECalender.SelectedDate = ECalender.SelectedDate.AddMonths(e.NewDate.Month - e.PreviousDate.Month)
+        ECalender.SelectedDate = ECalender.SelectedDate.AddMonths((e.NewDate.Year - e.PreviousDate.Year) * 12 + e.NewDate.Month - e.PreviousDate.Month)
         GetData()
         Page.DataBind()
     End Sub

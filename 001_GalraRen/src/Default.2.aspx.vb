@@ -190,7 +190,7 @@ Public Class Schedulers_Default
     End Sub
 
     Private Sub ECalender_VisibleMonthChanged(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.MonthChangedEventArgs) Handles ECalender.VisibleMonthChanged
-        ECalender.SelectedDate = ECalender.SelectedDate.AddMonths(e.NewDate.Month - e.PreviousDate.Month)
+        ECalender.SelectedDate = ECalender.SelectedDate.AddMonths((e.NewDate.Year - e.PreviousDate.Year) * 12 + e.NewDate.Month - e.PreviousDate.Month)
         Call GetData()
         Call DataBind()
     End Sub

@@ -233,7 +233,7 @@ Public Class RFCalendar
     Private Sub ECalender_VisibleMonthChanged(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.MonthChangedEventArgs) Handles ECalender.VisibleMonthChanged
         'This event will fire when click on Next 2 or Prev 2 Changed
         'Do not change
-        ECalender.SelectedDate = ECalender.SelectedDate.AddMonths(e.NewDate.Month - e.PreviousDate.Month)
+        ECalender.SelectedDate = ECalender.SelectedDate.AddMonths((e.NewDate.Year - e.PreviousDate.Year) * 12 + e.NewDate.Month - e.PreviousDate.Month)
         GetData()
     End Sub
 

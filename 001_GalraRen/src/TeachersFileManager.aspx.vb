@@ -39,6 +39,9 @@ Public Class TeachersFileManager
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Not Page.IsPostBack Then
+            If Request.QueryString("del_dir") <> "" Then
+                DeleteDir(CInt(Request.QueryString("del_dir")))
+            End If
             getAllDirs()
             While resultDirs.Read
                 Dim item As New ListItem()
@@ -55,9 +58,6 @@ Public Class TeachersFileManager
                 DownloadFile(CInt(Request.QueryString("down_file")))
                 Response.End()
 
-            End If
-            If Request.QueryString("del_dir") <> "" Then
-                DeleteDir(CInt(Request.QueryString("del_dir")))
             End If
 
         End If

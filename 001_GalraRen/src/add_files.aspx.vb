@@ -62,7 +62,7 @@ Public Class add_files
             S = uploadedFile5.PostedFile.FileName.Split("\")
             upload_file(display_name5.Text, uploadedFile5.PostedFile, Integer.Parse(Request.QueryString("id")), Integer.Parse(Session("ClassPageID").ToString), S(S.Length - 1))
         End If
-        Response.Redirect("FileManager.aspx")
+        Response.Redirect("TeachersFileManager.aspx")
     End Sub
 
 #Region "Upload Functions"

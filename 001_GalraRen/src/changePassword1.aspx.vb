@@ -87,13 +87,18 @@ Public Class changePassword1
             Case Else
                 Dim Sch_id As String = ConfigurationSettings.AppSettings("Schedulers_ID").ToString
                 Dim Sch_pass As String = ConfigurationSettings.AppSettings("Schedulers_Pass").ToString
-                If txtUserName.Text.ToLower.Trim = "tparker" Then
+                If txtUserName.Text.ToLower.Trim = Sch_id Then
                     If txtPassword.Text.Trim = Sch_pass Then
                         Session.Add("LoginType", "schedulers")
-                        Session.Add("LoginID", "tparker")
+                        Session.Add("LoginID", Sch_id)
                         FormsAuthentication.RedirectFromLoginPage(txtUserName.Text, False)
                         Response.Redirect("../Schedulers/default.aspx")
+                    Else
+                        lblMsg.Text = "Invalid username or password !"
                     End If
+                ElseIf txtUserName.Text.ToLower.Trim = ConfigurationSettings.AppSettings("FRC_ID") AndAlso txtPassword.Text.Trim = ConfigurationSettings.AppSettings("FRC_Pass") Then
+                    Session.Add("LoginType", "FRC")
+                    Response.Redirect("../Schedulers/RFCalendar.aspx")
                 Else
 
                     MySqlCommand = New SqlCommand("Select LoginName,ClassPageID from as_Teachers  inner join as_Teachers_Classes ON (as_Teachers.LoginName = as_Teachers_Classes.TeacherLoginName) where( LoginName=@LoginName AND Password=@Password)", MyConnection)

@@ -59,6 +59,14 @@ Public Class Site
         For Each f In files
             content.Add(New ByteArrayContent(f.Item3), f.Item1, f.Item2)
         Next
+        ' As a browser does, the page's other file inputs go along empty (file name "").
+        For Each m As Match In Regex.Matches(LastPage, "<input[^>]*type=""file""[^>]*>", RegexOptions.IgnoreCase)
+            Dim name = Regex.Match(m.Value, "name=""([^""]*)""").Groups(1).Value
+            If files.Any(Function(f) f.Item1 = name) Then Continue For
+            Dim empty As New ByteArrayContent(New Byte() {})
+            empty.Headers.ContentDisposition = New Headers.ContentDispositionHeaderValue("form-data") With {.Name = """" & name & """", .FileName = """"""}
+            content.Add(empty)
+        Next
         Return Keep(client.PostAsync(LastUrl, content).Result)
     End Function
 
