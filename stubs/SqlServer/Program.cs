@@ -475,7 +475,7 @@ sealed class Session(TcpClient client, string mariaBase)
         int headers = BitConverter.ToInt32(p, 0); // ALL_HEADERS, skipped by its length
         string sql = Encoding.Unicode.GetString(p, headers, p.Length - headers);
         var w = new W();
-        var (count, failed) = await Run(w, await Command(Rewrite(sql)), DONE);
+        var (count, failed) = await Run(w, await Command(await InsertColumns(Rewrite(sql))), DONE);
         return Done(w, DONE, (count >= 0 ? COUNT : 0) | (failed ? ERROR : 0), 0, Math.Max(count, 0));
     }
 
@@ -503,7 +503,7 @@ sealed class Session(TcpClient client, string mariaBase)
     /// <summary>sp_executesql: statement, declarations, values; outputs travel in MariaDB user variables.</summary>
     async Task ExecuteSql(W w, List<Param> ps)
     {
-        string sql = Rewrite((string)ps[0].Value);
+        string sql = await InsertColumns(Rewrite((string)ps[0].Value));
         var values = ps.Skip(2).ToList();
         var outs = values.Where(x => x.Output).ToList();
         bool failed = false;
@@ -724,6 +724,18 @@ sealed class Session(TcpClient client, string mariaBase)
 
     // ---------- T-SQL to MariaDB ----------
 
+    /// <summary>T-SQL's INSERT INTO t VALUES (...) without a column list skips the identity column;
+    /// MariaDB wants every column, so the list of the other visible columns is put in.</summary>
+    async Task<string> InsertColumns(string sql)
+    {
+        var m = Regex.Match(sql, @"^\s*insert\s+into\s+`?(\w+)`?(?=\s*values\s*\()", RegexOptions.IgnoreCase);
+        if (!m.Success) return sql;
+        var q = await Command("SELECT GROUP_CONCAT('`', column_name, '`' ORDER BY ordinal_position) FROM information_schema.columns " +
+            "WHERE table_schema = DATABASE() AND table_name = @t AND extra NOT LIKE '%auto_increment%' AND extra NOT LIKE '%INVISIBLE%'");
+        q.Parameters.AddWithValue("@t", m.Groups[1].Value.ToLowerInvariant());
+        return await q.ExecuteScalarAsync() is string columns ? sql.Insert(m.Index + m.Length, $" ({columns})") : sql;
+    }
+
     /// <summary>Rewrites the T-SQL forms the project's statements use, and no more.
     /// String literals are set aside first so nothing inside '...' is touched.</summary>
     public static string Rewrite(string sql)
@@ -751,6 +763,8 @@ sealed class Session(TcpClient client, string mariaBase)
         s = Regex.Replace(s, @"\bconvert\s*\(\s*n?varchar\s*\(\s*\d+\s*\)\s*,\s*([^,]+?)\s*,\s*106\s*\)", "DATE_FORMAT($1,'%d %b %Y')", I);
         // FROM(table) -> FROM table
         s = Regex.Replace(s, @"\bFROM\s*\(\s*(\w+)\s*\)", "FROM $1", I);
+        // MATCH is a reserved word in MariaDB: the tournament's column Match is quoted
+        s = Regex.Replace(s, @"(?<![@\w`])\bMatch\b(?!\s*\()", "`Match`", I);
         // TOP n -> LIMIT n at the end of that SELECT
         s = RewriteTop(s);
         return Regex.Replace(s, @"\x01(\d+)\x02", m => literals[int.Parse(m.Groups[1].Value)]);

@@ -38,6 +38,37 @@ public class Site
         return Post(all);
     }
 
+    /// <summary>The fields a browser would post from the last page as it stands: inputs other than
+    /// buttons (check boxes and radios only when checked), the selected (or first) option of each
+    /// list and text areas. Change some and hand them to Click or Post.</summary>
+    public Dictionary<string, string> Form()
+    {
+        const RegexOptions I = RegexOptions.IgnoreCase | RegexOptions.Singleline;
+        static string Attr(string tag, string name)
+        {
+            var m = Regex.Match(tag, $"\\s{name}=\"([^\"]*)\"", RegexOptions.IgnoreCase);
+            return m.Success ? WebUtility.HtmlDecode(m.Groups[1].Value) : null;
+        }
+        var values = new Dictionary<string, string>();
+        foreach (Match m in Regex.Matches(LastPage, "<input[^>]*>", I))
+        {
+            string type = (Attr(m.Value, "type") ?? "text").ToLowerInvariant(), name = Attr(m.Value, "name");
+            bool box = type is "checkbox" or "radio";
+            if (name == null || type is "submit" or "button" or "image" or "reset" or "file"
+                || (box && !Regex.IsMatch(m.Value, "\\schecked", I))) continue;
+            values[name] = Attr(m.Value, "value") ?? (box ? "on" : "");
+        }
+        foreach (Match m in Regex.Matches(LastPage, "(<select[^>]*>)(.*?)</select>", I))
+        {
+            var options = Regex.Matches(m.Groups[2].Value, "<option[^>]*>", I);
+            var chosen = options.FirstOrDefault(o => Regex.IsMatch(o.Value, "\\sselected", I)) ?? options.FirstOrDefault();
+            if (Attr(m.Groups[1].Value, "name") is string name && chosen != null) values[name] = Attr(chosen.Value, "value") ?? "";
+        }
+        foreach (Match m in Regex.Matches(LastPage, "(<textarea[^>]*>)(.*?)</textarea>", I))
+            if (Attr(m.Groups[1].Value, "name") is string name) values[name] = WebUtility.HtmlDecode(m.Groups[2].Value);
+        return values;
+    }
+
     /// <summary>Posts the last page's form as multipart data with the given fields and files (field name, file name, content).</summary>
     public string Upload(IDictionary<string, string> fields, params (string field, string name, byte[] data)[] files)
     {

@@ -374,6 +374,7 @@ namespace Tournamant
 						HomePhone.Text=dr["HomePhone"].ToString();
 						CellPhone.Text=dr["CellPhone"].ToString();
 						Signature.Text=dr["Signature"].ToString();
+						Button2.Text="Update";
 						conn.Close();
 					}
 				}

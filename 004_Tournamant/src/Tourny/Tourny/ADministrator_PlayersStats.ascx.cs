@@ -346,7 +346,7 @@ namespace Tourny.Tourny{
 				parameter[6].ParameterName="@Margin";
 				parameter[6].Value=Margin;
 				cmd.Parameters.Add(parameter[6]);
-			// btnTeam.Text, set by PopulateMatch and kept in view state across postbacks, picks
+			// btnTeam.Text, set by PopulateMatch or by a save and kept in view state across postbacks, picks
 			// INSERT or UPDATE. The INSERT lists no columns, so TournyTeamStats must have exactly
 			// these seven columns in this order.
 			if(btnTeam.Text=="Save")
@@ -363,6 +363,7 @@ namespace Tourny.Tourny{
 				con.Close();
 				// Reached only when the save did not throw.
 				Confirmation.Text="Updated";
+				btnTeam.Text="Update";
 			
 											
 			}
