@@ -40,6 +40,8 @@ namespace EasyWebEditorControl
 			session[ClientID + "AllowUpload"] = allowUpload;
 			session[ClientID + "AllowCreateDirs"] = allowCreateDirs;
 			session[ClientID + "AllowDeleteFilesAndDirs"] = allowDeleteFilesAndDirs;
+			// The editor has no rename setting: renaming goes with the right to delete.
+			session[ClientID + "AllowRenameFilesAndDirs"] = allowDeleteFilesAndDirs;
 			session[ClientID + "AllowedUploadFileExtensions"] = allowedUploadFileExts;
 			session[ClientID + "UploadSizeLimit"] = uploadSizeLimit;
 		}

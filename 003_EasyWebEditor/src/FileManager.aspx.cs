@@ -44,7 +44,7 @@ namespace EasyWebEditor
 		{
 			FPTextBoxID=Request.QueryString["TextBoxID"];
 			if (Session[FPTextBoxID+"UploadDir"]==null)
-				ReportError("Sorry, can't get necessary session data.","Check if your web browser and firewall allow cookies.\\nIf everything is OK, report the site administrator about this error.");
+				ReportError("Sorry, cannot get necessary session data.","Check if your web browser and firewall allow cookies.\\nIf everything is OK, report the site administrator about this error.");
 			else
 			{
 				_UploadDir=(string)Session[FPTextBoxID+"UploadDir"];
@@ -162,7 +162,7 @@ namespace EasyWebEditor
 			{
 				DataRow dr;
 				dr=dt.NewRow();
-				dr["FileName"]=fs.ToString();
+				dr["FileName"]=fs.Name;
 				dr["Modified"]=fs.LastWriteTime;
 			    switch (fs.GetType().ToString())
 				{
@@ -325,7 +325,7 @@ namespace EasyWebEditor
 			}
 			else if (e.CommandName=="Update") 
 			{	
-				string newName=((TextBox)e.Item.Cells[1].Controls[1]).Text;
+				string newName=Request.Form[((TextBox)e.Item.Cells[1].Controls[1]).UniqueID];
 				string prevName=ViewState["PrevFileFolderName"].ToString();
 
 				newName=_UploadDir+ViewState["fpUploadFolderRelativePath"].ToString()+"/"+newName;

@@ -57,7 +57,11 @@ Public Class Site
             content.Add(New StringContent(kv.Value), kv.Key)
         Next
         For Each f In files
-            content.Add(New ByteArrayContent(f.Item3), f.Item1, f.Item2)
+            ' As a browser does, each file goes with a content type (pictures by their extension).
+            Dim part As New ByteArrayContent(f.Item3)
+            Dim extension = IO.Path.GetExtension(f.Item2).ToLowerInvariant()
+            part.Headers.ContentType = New Headers.MediaTypeHeaderValue(If(extension = ".gif", "image/gif", If(extension = ".png", "image/png", If(extension = ".jpg", "image/jpeg", "application/octet-stream"))))
+            content.Add(part, f.Item1, f.Item2)
         Next
         ' As a browser does, the page's other file inputs go along empty (file name "").
         For Each m As Match In Regex.Matches(LastPage, "<input[^>]*type=""file""[^>]*>", RegexOptions.IgnoreCase)
