@@ -82,7 +82,7 @@ Public Class CensusPage
 
         With cmdInsert
             '------------------------------------------------------------
-            .CommandText = "Insert into as_Census (FName1,LName,Address1,Phone1,Email1,PlaceofEmployment1,Talents1,GalraRenGraduate1,GraduateDate1,MaritalStatus1,FName2,MaidenName,Address2,Phone2,Email2,Talents2,GalraRenGraduate2,GraduateDate2,IsArchive,ReasonToLeave, IP) Values(@FName1,@LName,@Address1,@Phone1,@Email1,@PlaceofEmployment1,@Talents1,@GalraRenGraduate1,@GraduateDate1,@MaritalStatus1,@FName2,@MaidenName,@Address2,@Phone2,@Email2,@Talents2,@GalraRenGraduate2,@GraduateDate2,@IsArchive,@ReasonToLeave, @IP); Select @@identity;"
+            .CommandText = "Insert into as_Census (FName1,LName,Address1,Phone1,Email1,PlaceofEmployment1,Talents1,GalraRenGraduate1,GraduateDate1,MaritalStatus1,FName2,MaidenName,Address2,Phone2,Email2,PlaceofEmployment2,Talents2,GalraRenGraduate2,GraduateDate2,MaritalStatus2,IsArchive,ReasonToLeave, IP) Values(@FName1,@LName,@Address1,@Phone1,@Email1,@PlaceofEmployment1,@Talents1,@GalraRenGraduate1,@GraduateDate1,@MaritalStatus1,@FName2,@MaidenName,@Address2,@Phone2,@Email2,@PlaceofEmployment2,@Talents2,@GalraRenGraduate2,@GraduateDate2,@MaritalStatus2,@IsArchive,@ReasonToLeave, @IP); Select @@identity;"
 
             .Parameters.Add("@FName1", SqlDbType.VarChar, 50)
             .Parameters("@FName1").Value = txtFName1.Text

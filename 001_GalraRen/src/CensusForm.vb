@@ -81,6 +81,7 @@ Public MustInherit Class CensusForm
             RaiseEvent CensusError()
             Return
         End If
+        lblError.Visible = False
 
 
         Dim CensusID As Integer

@@ -42,7 +42,7 @@ Public MustInherit Class Counter
                 .Connection = cnCounter
                 .CommandType = CommandType.Text
                 .CommandText = "Select Count(Banner_ID) from as_BannerHits where Page_ID=" & _PageID
-                lblCounter.Text = "100000"
+                lblCounter.Text = .ExecuteScalar.ToString
                 lblCounter.Text = "Hit Counts for this page: " & lblCounter.Text.PadLeft(8, "0"c)
                 .Dispose()
             End With

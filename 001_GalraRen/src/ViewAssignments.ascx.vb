@@ -167,7 +167,7 @@ Public MustInherit Class ViewAssignments
             daClassAssignments.SelectCommand.Parameters("@ClassID").Value = _ClassID
             daClassAssignments.SelectCommand.Parameters("@AID").Value = 0
             daClassAssignments.Fill(DsClassAssignments1)
-            DG_ClassAssignments.DataSource = New DataView(DsClassAssignments1.Tables("GetClassAssignment"))
+            DG_ClassAssignments.DataSource = New DataView(DsClassAssignments1.Tables("GetClassAssignment"), "", ViewState("SortBy") & ViewState("Direction"), DataViewRowState.CurrentRows)
             DG_ClassAssignments.DataBind()
 
             Dim z As DataRow
@@ -206,7 +206,7 @@ Public MustInherit Class ViewAssignments
             lblBody.Visible = True
             lblBody.Text = "No Assignments have been created for this class yet!"
         Else
-            If DG_ClassAssignments.Items.Count <= DG_ClassAssignments.PageSize Then
+            If DG_ClassAssignments.PageCount <= 1 Then
                 DG_ClassAssignments.PagerStyle.Visible = False
             End If
         End If

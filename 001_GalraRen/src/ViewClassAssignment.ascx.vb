@@ -131,4 +131,8 @@ Public MustInherit Class ViewClassAssignment
 			End If
 		End If
 	End Sub
+
+	Private Sub lnkAttachment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lnkAttachment.Click, imgbtnAttachement.Click
+		Response.Redirect("contents/Assignments/" & lnkAttachment.CommandArgument, True)
+	End Sub
 End Class
