@@ -212,7 +212,7 @@ Public Class MgrLinks
   ''' Deletes every checked row whose page has no child pages. Rows that have children stay, and the
   ''' error panel is shown.
   ''' </summary>
-  Private Sub delselected_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub delselected_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles delselected.Click
     'Here we check which rows are checked and delete them if possible
     For Each dgi As DataGridItem In DG_Links.Items
       If dgi.ItemType = ListItemType.Item Or dgi.ItemType = ListItemType.AlternatingItem Then

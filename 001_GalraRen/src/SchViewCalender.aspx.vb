@@ -300,7 +300,7 @@ Public Class SchViewCalender
     End Sub
 
     Private Sub ECalender_VisibleMonthChanged(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.MonthChangedEventArgs) Handles ECalender.VisibleMonthChanged
-        ECalender.SelectedDate = ECalender.SelectedDate.AddMonths(e.NewDate.Month - e.PreviousDate.Month)
+        ECalender.SelectedDate = ECalender.SelectedDate.AddMonths((e.NewDate.Year - e.PreviousDate.Year) * 12 + e.NewDate.Month - e.PreviousDate.Month)
         GetData()
         Page.DataBind()
     End Sub

@@ -291,7 +291,7 @@ Public Class ViewCalender
         ' Moves the selected date by the month difference so the event list follows the shown
         ' month. Going from month 3 to month 4 adds one; AddMonths moves day 31 to the last day of
         ' a shorter month.
-        ECalender.SelectedDate = ECalender.SelectedDate.AddMonths((e.NewDate.Month - e.PreviousDate.Month))
+        ECalender.SelectedDate = ECalender.SelectedDate.AddMonths((e.NewDate.Year - e.PreviousDate.Year) * 12 + e.NewDate.Month - e.PreviousDate.Month)
         GetData()
         Page.DataBind()
     End Sub

@@ -133,7 +133,7 @@ Public Class MgrLinks1
 
         ' The first row alone decides. If its ColumnOrder is 0, every row is numbered again from 1
         ' in the order of Dt.
-        If Not (Dt Is Nothing) And Dt.Rows.Count > 0 And (Dt.Rows(0).Item("ColumnOrder") Is Nothing Or Dt.Rows(0).Item("ColumnOrder") = 0) Then
+        If Not (Dt Is Nothing) AndAlso Dt.Rows.Count > 0 AndAlso (Dt.Rows(0).Item("ColumnOrder") Is Nothing Or Dt.Rows(0).Item("ColumnOrder") = 0) Then
 
             Dim srcRow As DataRow
             Dim srcCommand As SqlClient.SqlCommand
