@@ -189,9 +189,8 @@ Public Class addNews
                 With Cmd
                     .CommandText = Qry
                     .CommandType = CommandType.Text
-                    ' The date goes in as text, so SQL Server's own conversion must read the
-                    ' MM/dd/yyyy form.
-                    .Parameters.AddWithValue("@Date", dateNews)
+                    ' The MM/dd/yyyy text goes in as a date.
+                    .Parameters.AddWithValue("@Date", CDate(dateNews))
                     .Parameters.AddWithValue("@Title", title)
                     .Parameters.AddWithValue("@Source", source)
                     .Parameters.AddWithValue("@Summary", summary)

@@ -51,6 +51,10 @@ Public Class AdminFileManager
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Not (Page.IsPostBack) Then
+            If Not (Request.QueryString("del_dir") = "") Then
+                DeleteDir(CType(Request.QueryString("del_dir"), Integer))
+            End If
+
             getAllDirs()
             While resultDirs.Read
                 Dim l As New ListItem
@@ -71,9 +75,6 @@ Public Class AdminFileManager
                 Response.End()
             End If
 
-            If Not (Request.QueryString("del_dir") = "") Then
-                DeleteDir(CType(Request.QueryString("del_dir"), Integer))
-            End If
         End If
     End Sub
 
@@ -420,7 +421,7 @@ Public Class AdminFileManager
 
                     If conn.State = ConnectionState.Open Then
                         conn.Close() : End If
-                    getAllDirs()
+                    Response.Redirect("AdminFileManager.aspx")
                 End If
             Catch ex As Exception
                 If conn.State = ConnectionState.Open Then

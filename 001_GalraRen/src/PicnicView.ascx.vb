@@ -79,7 +79,7 @@ Public MustInherit Class PicnicView
                         ' Alumnus and Former are treated as Boolean flags. The fixed YES/NO text
                         ' needs no encoding.
                         lblAlumnus.Text = IIf(dr("Alumnus"), "YES", "NO")
-                        lblYrGraduate.Text = Server.HtmlEncode(dr("GraduateYear"))
+                        lblYrGraduate.Text = Server.HtmlEncode(dr("GraduateYear").ToString())
                         lblFormer.Text = IIf(dr("Former"), "YES", "NO")
                         lblFormerPos.Text = Server.HtmlEncode(dr("FormerPosition"))
                         lblFormerPosYears.Text = Server.HtmlEncode(dr("FormerYears"))

@@ -76,6 +76,7 @@ Public Class changePassword1
                 strlogin = Convert.ToString(MySqlCommand.ExecuteScalar())
                 If strlogin = Trim(txtUserName.Text) Then
                     Session.Add("LoginType", "administrator")
+                    Session.Add("ClassPageID", 0)
                     FormsAuthentication.RedirectFromLoginPage(txtUserName.Text, False)
                     Response.Redirect("default.aspx")
                 Else
