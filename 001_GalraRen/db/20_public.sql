@@ -1,7 +1,6 @@
 -- GalraRen's public side: home news and texts, the content pages' navigation, related contacts
 -- and links, the hit counter, and the visitors' forms (census, alumni, picnic, technology
--- survey). Seed rows: the pages whose IDs the code fixes (the menu's sections and their menu
--- children, the quick links under 29, the news page 10650) and the texts the home pages read.
+-- survey). Seed rows: the pages whose IDs the code fixes.
 
 -- addNews inserts positionally: values(@Date,@Title,@Source,@Summary,@Details,1,@Type) (the
 -- stand-in puts in the column list without the identity ID).
@@ -16,6 +15,7 @@ CREATE TABLE as_News (
   Type VARCHAR(50) NULL
 );
 
+-- Default1's welcome texts: it reads the first row; no page writes the table.
 CREATE TABLE as_PageText (
   HomepageFatherName VARCHAR(255) NULL,
   HomepageText TEXT NULL
@@ -140,44 +140,24 @@ END //
 
 DELIMITER ;
 
--- The menu's sections (ClientMenu: 28, 3, 8153, 42, 43, 45, 44), their menu children, the home
--- link 29 with its quick links, the school link 5, and the news page 10650 whose top picture
--- the home page shows. Sections hang under the root page 1; 8153 sits at Level 2 under 3 and 5.
--- The pictures the home page reads (pages 3 and 10650) must not be NULL.
+-- The pages whose IDs the code fixes: the menu's sections (ClientMenu: 28, 3, 8153, 42, 43, 45,
+-- 44), the home link 29 (its children are Default1's quick links), the school link 5, and the
+-- news page 10650 whose top picture Default1 shows. Sections hang under the root page 1; the
+-- menu links 8153 at Level 2, so it sits under 5 under 3. The pictures Default1 reads (pages 3
+-- and 10650) must not be NULL.
 INSERT INTO as_Pages (ID, PageName, Body, BodyHeading, TopPicture, RightPicture, ParentID,
   RightPicDesc, PageType, CanDelete, URL, samewindow, external_link, menuitem, ColumnOrder) VALUES
-  (28, 'Church', '<p>Welcome to the parish.</p>', 'Our Parish', '', '', 1, NULL, 'Page', 0, '-', 1, 'Internal', 0, 1),
-  (3, 'School', '<p>Welcome to the school.</p>', 'Our School', '', '', 1, NULL, 'Page', 0, '-', 1, 'Internal', 0, 2),
+  (28, 'Church', '', 'Our Parish', '', '', 1, NULL, 'Page', 0, '-', 1, 'Internal', 0, 1),
+  (3, 'School', '', 'Our School', '', '', 1, NULL, 'Page', 0, '-', 1, 'Internal', 0, 2),
   (42, 'Boosters', '', 'Boosters', '', '', 1, NULL, 'Page', 0, '-', 1, 'Internal', 0, 4),
   (43, 'Calendar', '', 'Calendar', '', '', 1, NULL, 'Page', 0, '-', 1, 'Internal', 0, 5),
   (45, 'Special Events', '', 'Special Events', '', '', 1, NULL, 'Page', 0, '-', 1, 'Internal', 0, 6),
-  (44, 'Contact Us', '<p>Parish office, 1 Church Street.</p>', 'Contact Us', '', '', 1, NULL, 'Page', 0, '-', 1, 'Internal', 0, 7),
+  (44, 'Contact Us', '', 'Contact Us', '', '', 1, NULL, 'Page', 0, '-', 1, 'Internal', 0, 7),
   (29, 'Home', '', 'Home', '', '', 28, NULL, 'Page', 0, '-', 1, 'Internal', 1, 1),
-  (2801, 'Parish Life', '<p>Groups and ministries of the parish.</p>', 'Parish Life',
-   '.\contents\images\2801top.gif', '.\contents\images\2801right.gif', 28, 'Parish hall', 'Page', 1, '-', 1, 'Internal', 1, 2),
-  (2811, 'Ministries', '<p>Lectors, choir and ushers.</p>', 'Ministries', '', '', 2801, NULL, 'Page', 1, '-', 1, 'Internal', 0, 1),
-  (2803, 'Diocese', '', 'Diocese', '', '', 28, NULL, 'Page', 1, 'www.diocese.example', 1, 'External', 1, 3),
   (5, 'School Home', '', 'School Home', '', '', 3, NULL, 'Page', 0, '-', 1, 'Internal', 1, 1),
-  (3001, 'Admissions', '<p>How to enroll.</p>', 'Admissions', '', '', 3, NULL, 'Page', 1, '', 1, 'Internal', 1, 2),
-  (8153, 'Prep', '<p>The preparatory classes.</p>', 'Prep', '', '', 5, NULL, 'Page', 0, '-', 1, 'Internal', 0, 1),
-  (8154, 'Prep Classes', '<p>Classes for the youngest.</p>', 'Prep Classes', '', '', 8153, NULL, 'Page', 1, '-', 1, 'Internal', 1, 1),
-  (2901, 'Mass Times', '<p>Sunday 9 and 11.</p>', 'Mass Times', '', '', 29, NULL, 'Page', 1, '-', 1, 'Internal', 0, 1),
-  (2902, 'Diocese Website', '', 'Diocese Website', '', '', 29, NULL, 'Page', 1, 'www.diocese.example', 0, 'External', 0, 2),
-  (10650, 'News', '', 'News', '.\contents\images\10650top.gif', '', 1, NULL, 'Page', 0, '-', 1, 'Internal', 0, 8);
+  (8153, 'Prep', '', 'Prep', '', '', 5, NULL, 'Page', 0, '-', 1, 'Internal', 0, 1),
+  (10650, 'News', '', 'News', '', '', 1, NULL, 'Page', 0, '-', 1, 'Internal', 0, 8);
 
-INSERT INTO as_RelContacts (Page_ID, Heading, InfoText) VALUES
-  (2801, 'Parish office', 'office@parish.example');
-INSERT INTO as_ContactLinks (Page_ID, LinkName, LinkURL, LinkPic) VALUES
-  (2801, 'Parish calendar', 'http://www.parish.example/calendar', '');
-INSERT INTO as_BannerHits (Page_ID) VALUES (2801), (2801), (2801), (2466), (2466);
-
+-- Default1's welcome texts are the first row of as_PageText; no page writes it.
 INSERT INTO as_PageText (HomepageFatherName, HomepageText) VALUES
   ('Father John', 'Welcome to our parish and school community.');
-
--- Dated ahead so that news added later does not push them out of the home page's top four;
--- the church item and the disabled one must not show there.
-INSERT INTO as_News (Date, Title, Source, Summary, Details, Status, Type) VALUES
-  ('2099-01-03', 'Parish picnic in June', '', 'All families are welcome.', '', 1, 'home'),
-  ('2099-01-02', 'School open day', '', 'Meet the teachers.', '', 1, 'both'),
-  ('2099-01-04', 'Choir rehearsal moved', '', 'Church news only.', '', 1, 'church'),
-  ('2099-01-05', 'Withdrawn notice', '', 'Disabled item.', '', 0, 'home');

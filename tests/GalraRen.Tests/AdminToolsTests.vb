@@ -15,10 +15,10 @@ Public Class AdminNewsAndSloganTests
     End Function
 
     ''' <summary>Adds a news item through addNews.aspx and returns its ID from the News list.</summary>
-    Private Shared Function AddNews(browser As Site, title As String) As String
+    Friend Shared Function AddNews(browser As Site, title As String, Optional newsDate As String = "01/15/2098", Optional type As String = "home") As String
         browser.GetPage("admins/addNews.aspx")
         Assert.Contains("Add News", browser.LastPage)
-        Assert.Contains("News successfully saved", browser.Click("SaveBtn", NewsFields("01/15/2098", title, "home")))
+        Assert.Contains("News successfully saved", browser.Click("SaveBtn", NewsFields(newsDate, title, type)))
         Return Regex.Match(browser.GetPage("admins/News.aspx"), "<b>" & title & "</b>.*?addNews\.aspx\?id=(\d+)'", RegexOptions.Singleline).Groups(1).Value
     End Function
 
@@ -70,24 +70,19 @@ Public Class AdminNewsAndSloganTests
     End Sub
 
     <Fact>
-    Public Sub TheNewsPagesTopPictureIsRemovedAndUploaded()
-        ' The shipped picture goes back up, so the news page ends as it started.
-        Dim picture = IO.Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "..", "001_GalraRen", "src", "contents", "images", "10650top.gif")
-        Dim gif = IO.File.ReadAllBytes(picture)
+    Public Sub TheNewsPagesTopPictureIsUploadedAndRemoved()
+        Dim file = IO.Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "..", "001_GalraRen", "src", "contents", "images", "10650top.gif")
         Dim browser As New Site()
-        Try
-            browser.GetPage("admins/News.aspx")
-            Dim page = browser.Click("RemoveTPic")
-            Assert.DoesNotContain("id=""imgTop""", page)
-            Assert.Equal("", Site.Sql("SELECT TopPicture FROM as_Pages WHERE ID = 10650").Trim())
-        Finally
-            browser.GetPage("admins/News.aspx")
-            browser.Upload(New Dictionary(Of String, String) From {{"btnTopPicUpdate", "Upload top picture"}}, {Tuple.Create("TopPicture", "top.gif", gif)})
-        End Try
-        Assert.Contains("src=""..\contents\images\10650top.gif""", browser.LastPage)
+        browser.GetPage("admins/News.aspx")
+        Dim page = browser.Upload(Fields("btnTopPicUpdate", "Upload top picture"), Picture("TopPicture", "top.gif"))
+        Assert.Contains("src=""..\contents\images\10650top.gif""", page)
         ' (The mariadb client doubles the backslashes it prints.)
         Assert.Equal(".\contents\images\10650top.gif", Site.Sql("SELECT TopPicture FROM as_Pages WHERE ID = 10650").Trim().Replace("\\", "\"))
-        Assert.Equal(gif, IO.File.ReadAllBytes(picture))
+        Assert.Equal(Gif, IO.File.ReadAllBytes(file))
+
+        page = browser.Click("RemoveTPic")
+        Assert.DoesNotContain("id=""imgTop""", page)
+        Assert.Equal("", Site.Sql("SELECT TopPicture FROM as_Pages WHERE ID = 10650").Trim())
     End Sub
 
     <Fact>

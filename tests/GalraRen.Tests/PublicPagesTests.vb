@@ -6,29 +6,20 @@ Imports Xunit
 ''' tools that change the home pages, so they do not run at the same time.</summary>
 <Collection("home page settings")>
 Public Class PublicPagesTests
-    Private Shared Function Unique(prefix As String) As String
-        Return prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
-
-    ''' <summary>A new page under the given parent, made as the link managers make one; returns its ID.</summary>
-    Private Shared Function NewPage(name As String, parentId As String, Optional more As String = "") As String
-        Return Site.Sql("INSERT INTO as_Pages (PageName, Body, BodyHeading, TopPicture, RightPicture, RightPicDesc, ParentID, ColumnOrder) VALUES ('" &
-                        name & "', '<p>Body of " & name & "</p>', 'Heading of " & name & "', " & If(more = "", "'', '', NULL", more) & ", " & parentId & ", 1); SELECT LAST_INSERT_ID()").Trim()
-    End Function
-
     <Fact>
     Public Sub TheHomePagesShowTitleSloganAndTheFourNewestHomeNews()
+        Dim admin As New Site()
         Dim mark = Unique("n")
         Dim longTitle = mark & " " & New String("x"c, 60)
         ' Five home items, newer than any other news; a newer church item and a newer disabled one.
-        Site.Sql("INSERT INTO as_News (Date, Title, Source, Summary, Details, Status, Type) VALUES " &
-                 "('2100-01-01', '" & mark & " one', '', '', '', 1, 'home'), ('2100-01-02', '" & mark & " two', '', '', '', 1, 'both'), " &
-                 "('2100-01-03', '" & mark & " three', '', '', '', 1, 'home'), ('2100-01-04', '" & longTitle & "', '', '', '', 1, 'home'), " &
-                 "('2100-01-05', '" & mark & " five', '', '', '', 1, 'home'), ('2100-01-06', '" & mark & " church', '', '', '', 1, 'church'), " &
-                 "('2100-01-07', '" & mark & " off', '', '', '', 0, 'home')")
+        Dim items = {mark & " one", "home", mark & " two", "both", mark & " three", "home", longTitle, "home", mark & " five", "home", mark & " church", "church", mark & " off", "home"}
+        Dim ids As New List(Of String)
         Try
+            For i = 0 To 6
+                ids.Add(AdminNewsAndSloganTests.AddNews(admin, items(2 * i), "01/0" & (i + 1) & "/2100", items(2 * i + 1)))
+            Next
+            admin.GetPage("admins/News.aspx?action=disable&id=" & ids(6))
             Dim root = Site.Sql("SELECT PageName, BodyHeading FROM as_Pages WHERE ParentID = -1").Trim().Split(ControlChars.Tab)
-            Dim longId = Site.Sql("SELECT ID FROM as_News WHERE Title = '" & longTitle & "'").Trim()
             For Each url In {"default.aspx", "Default1.aspx"}
                 Dim page = New Site().GetPage(url)
                 Assert.Contains("<title>" & root(0) & "</title>", page)
@@ -36,70 +27,90 @@ Public Class PublicPagesTests
                 Dim titles = Regex.Matches(page, "NewsDetailsHome\.aspx\?id=\d+&#39;\)""><a href='#'>([^<]*)</a>").Cast(Of Match)().Select(Function(m) m.Groups(1).Value).ToList()
                 Dim cut = If(url = "default.aspx", longTitle.Substring(0, 48) & "...", longTitle)
                 Assert.Equal({mark & " five", cut, mark & " three", mark & " two"}, titles)
-                Assert.Contains("NewsDetailsHome.aspx?id=" & longId & "&#39;", page)
+                Assert.Contains("NewsDetailsHome.aspx?id=" & ids(3) & "&#39;", page)
             Next
         Finally
-            Site.Sql("DELETE FROM as_News WHERE Title LIKE '" & mark & "%'")
+            For Each id In ids
+                admin.GetPage("admins/News.aspx?action=delete&id=" & id)
+            Next
         End Try
     End Sub
 
     <Fact>
     Public Sub Default1ShowsTheQuickLinksTheNewsPictureAndTheWelcomeText()
-        Dim picture = Site.Sql("SELECT TopPicture FROM as_Pages WHERE ID = 10650").Trim()
-        Site.Sql("UPDATE as_Pages SET TopPicture = '.\contents\images\10650top.gif' WHERE ID = 10650")
+        Dim admin = LoginTests.LogIn("admin", "admin")
+        Dim mark = Unique("q")
+        ' The quick links are the children of page 29; the welcome texts have no page that writes them.
+        Dim quickLinks = {NewPage(admin, "29", mark & " times"), NewPage(admin, "29", mark & " web", "www." & mark & ".example", "External")}
+        admin.GetPage("admins/News.aspx")
+        admin.Upload(Fields("btnTopPicUpdate", "Upload top picture"), Picture("TopPicture", "top.gif"))
+        Site.Sql("DELETE FROM as_PageText; INSERT INTO as_PageText VALUES ('Father " & mark & "', 'Welcome to " & mark & ".')")
         Dim page As String
         Try
             page = New Site().GetPage("Default1.aspx")
         Finally
-            Site.Sql("UPDATE as_Pages SET TopPicture = '" & picture & "' WHERE ID = 10650")
+            Site.Sql("DELETE FROM as_Pages WHERE ID IN (" & String.Join(",", quickLinks) & ")")
         End Try
         Dim quick = Regex.Match(page, "<table id=""QuickLinksTable"">.*?</table>", RegexOptions.Singleline).Value
-        Assert.Contains("href='http://www.parish.example/main.aspx?Level=2&ID=2901' target='_self'>Mass Times</a>", quick)
-        Assert.Contains("onclick=""javascript:window.open(&#39;http://www.diocese.example&#39;)""><a style='COLOR: #555737; FONT-SIZE: 12px' href='#'>Diocese Website</a>", quick)
+        Assert.Contains("href='http://www.parish.example/main.aspx?Level=2&ID=" & quickLinks(0) & "' target='_self'>" & mark & " times</a>", quick)
+        Assert.Contains("onclick=""javascript:window.open(&#39;http://www." & mark & ".example&#39;)""><a style='COLOR: #555737; FONT-SIZE: 12px' href='#'>" & mark & " web</a>", quick)
         Assert.Contains("<td id=""NewsImageTD""><img id=""NewsTop"" src="".\contents\images\10650top.gif""", page)
         Assert.Contains("<img id=""Image1"" src=""contents/images/47top.jpg""", page)
-        Assert.Contains("<span id=""FatherNameSpan"">Father John</span>", page)
-        Assert.Contains("<span id=""WelcomeLbl"">Welcome to our parish and school community.</span>", page)
+        Assert.Contains("<span id=""FatherNameSpan"">Father " & mark & "</span>", page)
+        Assert.Contains("<span id=""WelcomeLbl"">Welcome to " & mark & ".</span>", page)
     End Sub
 
     <Fact>
     Public Sub TheMenuListsTheFixedSectionsWithTheirMenuChildren()
-        Dim menu = Regex.Match(New Site().GetPage("default.aspx"), "<ul id='nav'>.*</ul>").Value
+        Dim admin = LoginTests.LogIn("admin", "admin")
+        Dim mark = Unique("m")
+        Dim made = {NewPage(admin, "28", mark & " life", menu:=True), NewPage(admin, "28", mark & " web", "www." & mark & ".example", "External", True),
+                    NewPage(admin, "8153", mark & " prep", menu:=True), NewPage(admin, "28", mark & " hidden")}
+        Dim menu As String
+        Try
+            menu = Regex.Match(New Site().GetPage("default.aspx"), "<ul id='nav'>.*</ul>").Value
+        Finally
+            Site.Sql("DELETE FROM as_Pages WHERE ID IN (" & String.Join(",", made) & ")")
+        End Try
         Dim sections = Regex.Matches(menu, "<li><a href='[^']*' target='[^']*'>([A-Z ]+)</a>").Cast(Of Match)().Select(Function(m) m.Groups(1).Value)
         Assert.Equal({"CHURCH", "SCHOOL", "PREP", "BOOSTERS", "CALENDAR", "SPECIAL EVENTS", "CONTACT US"}, sections)
         ' A page without a URL of its own opens in main.aspx, one with a URL goes there; under PREP at Level 3.
-        Assert.Contains("<a href='http://parish.example/main.aspx?Level=1&ID=2801' target='_self'>Parish Life</a>", menu)
-        Assert.Contains("<a href='http://www.diocese.example' target='_blank'>Diocese</a>", menu)
-        Assert.Contains("<a href='http://parish.example/main.aspx?Level=3&ID=8154' target='_self'>Prep Classes</a>", menu)
+        Assert.Contains("<a href='http://parish.example/main.aspx?Level=1&ID=" & made(0) & "' target='_self'>" & mark & " life</a>", menu)
+        Assert.Contains("<a href='http://www." & mark & ".example' target='_blank'>" & mark & " web</a>", menu)
+        Assert.Contains("<a href='http://parish.example/main.aspx?Level=3&ID=" & made(2) & "' target='_self'>" & mark & " prep</a>", menu)
         Assert.Contains("<a href='http://sms.parish.example/school/school.aspx' target='_self'>School Home</a>", menu)
-        ' Ministries is not a menu item.
-        Assert.DoesNotContain("Ministries", menu)
+        ' A page that is no menu item is not listed.
+        Assert.DoesNotContain(mark & " hidden", menu)
     End Sub
 
     <Fact>
     Public Sub AContentPageShowsItsTextPicturesContactsLinksAndNavigation()
+        Dim admin = LoginTests.LogIn("admin", "admin")
         Dim name = Unique("Youth")
-        Dim parent = NewPage(name, "28", "'.\contents\images\2801top.gif', '.\contents\images\2801right.gif', 'Youth hall'")
-        Dim sibling = NewPage(name & " sib", "28")
-        Dim child = NewPage(name & " child", parent)
-        Site.Sql("INSERT INTO as_RelContacts (Page_ID, Heading, InfoText) VALUES (" & parent & ", 'Youth leader', 'leader@parish.example');" &
-                 "INSERT INTO as_ContactLinks (Page_ID, LinkName, LinkURL, LinkPic) VALUES (" & parent & ", 'Youth camp', 'http://camp.example', '')")
+        Dim parent = NewPage(admin, "28", name)
+        Dim sibling = NewPage(admin, "28", name & " sib")
+        Dim child = NewPage(admin, parent, name & " child")
+        admin.GetPage("admins/MgrContent.aspx?Level=1&ID=" & parent)
+        admin.Click("btnUpdate", Fields("txtPageName", name, "txtPageHeading", "Heading of " & name, "EWE1HTMLCONTENT", "<p>Body of " & name & "</p>"))
+        admin.Upload(Fields("btnTopPicUpdate", "Upload"), Picture("TopPicture", "top.gif"))
+        admin.Upload(Fields("btnRightPicUpdate", "Update", "txtImageDesc", "Youth hall"), Picture("RightPicture", "right.gif"))
+        admin.Click("AddRelContact1$btnSave", Fields("AddRelContact1$txtHeading", "Youth leader", "AddRelContact1$txtInfo", "leader@parish.example"))
+        admin.Click("AddRelLinks1$btnSave", Fields("AddRelLinks1$txtLinkText", "Youth camp", "AddRelLinks1$txtLinkAddress", "http://camp.example"))
         Dim browser As New Site()
         Dim page = browser.GetPage("main.aspx?ID=" & parent & "&Level=1")
         Assert.Contains("<span id=""lblPageHeading"">" & name & "</span>", page)
         Assert.Contains("<span id=""lblBodyHeading"">Heading of " & name & "</span>", page)
         Assert.Contains("<p>Body of " & name & "</p>", page)
-        Assert.Contains("<img id=""imgTop"" src="".\contents\images\2801top.gif""", page)
-        Assert.Contains("<img id=""imgRight"" src="".\contents\images\2801right.gif""", page)
+        Assert.Contains("<img id=""imgTop"" src="".\contents\images\" & parent & "top.gif""", page)
+        Assert.Contains("<img id=""imgRight"" src="".\contents\images\" & parent & "right.gif""", page)
         Assert.Contains("<span id=""lblPicDesc"">Youth hall</span>", page)
         Assert.Contains("<h3>Youth leader</h3><p>leader@parish.example</p>", page)
         Assert.Contains("<a href='http://camp.example'>Youth camp</a>", page)
         ' The left navigation lists the section's pages with this one marked; a click opens another.
         Assert.Matches("class=""nav1linkon"" href=""[^""]*"">" & name & "</a>", page)
-        Dim target = Regex.Match(page, "__doPostBack\(&#39;([^&]*)&#39;,&#39;&#39;\)"">" & name & " sib</a>").Groups(1).Value
-        browser.Post(New Dictionary(Of String, String) From {{"__EVENTTARGET", target}})
+        browser.Post(Fields("__EVENTTARGET", Target(page, name & " sib")))
         Assert.Equal("/main.aspx?Level=1&ID=" & sibling, browser.LastUrl)
-        Assert.Contains("<p>Body of " & name & " sib</p>", browser.LastPage)
+        Assert.Contains("<span id=""lblPageHeading"">" & name & " sib</span>", browser.LastPage)
 
         ' At Level 2 the parent is marked; a page without pictures shows none.
         page = New Site().GetPage("main.aspx?ID=" & child & "&Level=2")
@@ -110,21 +121,21 @@ Public Class PublicPagesTests
 
     <Fact>
     Public Sub TheHeaderShowsTheBulletinInTheChurchSectionAndTheSmsLoginElsewhere()
-        Dim church = New Site().GetPage("main.aspx?ID=" & NewPage(Unique("Choir"), NewPage(Unique("Music"), "28")) & "&Level=2")
+        Dim admin = LoginTests.LogIn("admin", "admin")
+        Dim church = New Site().GetPage("main.aspx?ID=" & NewPage(admin, NewPage(admin, "28", Unique("Music")), Unique("Choir")) & "&Level=2")
         Assert.Contains("<a id=""ClientTopPageNew1_smslogin"" href=""http://www.thecatholicdirectory.com/directory.cfm?fuseaction=display_site_info&amp;siteid=58620"">WEEKLY&nbsp;BULLETIN</a>", church)
         Assert.Contains("<td id=""ClientTopPageNew1_AlumniTD"" style=""display:none;;"">", church)
-        Dim school = New Site().GetPage("main.aspx?ID=3001&Level=1")
+        Dim school = New Site().GetPage("main.aspx?ID=" & NewPage(admin, "3", Unique("Admissions")) & "&Level=1")
         Assert.Contains("<a id=""ClientTopPageNew1_smslogin"" href=""http://parish-sms.example"">SMS&nbsp;LOGIN</a>", school)
         Assert.Contains("<td id=""ClientTopPageNew1_AlumniTD""><a href=""AlumniForm.aspx"">", school)
     End Sub
 
     <Fact>
     Public Sub TheCounterShowsThePagesHits()
-        Dim page = NewPage(Unique("Counted"), "28")
+        Dim admin = LoginTests.LogIn("admin", "admin")
+        Dim page = NewPage(admin, "28", Unique("Counted"))
+        ' No page records a hit.
         Site.Sql("INSERT INTO as_BannerHits (Page_ID) VALUES (" & page & "), (" & page & "), (" & page & ")")
-        Dim admin As New Site()
-        admin.GetPage("admins/Login.aspx")
-        admin.Click("btnLogin", New Dictionary(Of String, String) From {{"txtUserName", "admin"}, {"txtPassword", "admin"}})
         Assert.Contains("Hit Counts for this page: 00000003", admin.GetPage("admins/MgrContent.aspx?Level=1&ID=" & page))
     End Sub
 
