@@ -21,7 +21,7 @@ Public Class AdminCalendarTests
     <Fact>
     Public Sub TheAdminAddsEventsToTheChosenDayAcrossMonthsAndDeletesTheCheckedOnes()
         Dim admin = LoginTests.LogIn("admin", "admin")
-        Dim mark = Unique("ev")
+        Dim mark = Site.Unique("ev")
         Try
             ' A calendar page opens in the calendar editor.
             admin.GetPage("admins/MgrContent.aspx?Level=1&ID=4301")
@@ -58,7 +58,7 @@ Public Class AdminCalendarTests
     <Fact>
     Public Sub TheSchedulersEditorRenamesTheHeadingChangesTheTopPictureAndDeletesCheckedEvents()
         Dim admin = LoginTests.LogIn("admin", "admin")
-        Dim mark = Unique("se")
+        Dim mark = Site.Unique("se")
         Dim url = "admins/SchViewCalender.aspx?ID=4301&Level=1&view=Calendar"
         admin.GetPage(url)
         Dim heading = "Events " & mark

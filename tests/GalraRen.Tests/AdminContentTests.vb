@@ -5,10 +5,6 @@ Imports Xunit
 ''' <summary>What the admin's content tests share: the pages are made as the admin makes them, with
 ''' the link manager.</summary>
 Friend Module AdminPages
-    Friend Function Unique(prefix As String) As String
-        Return prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
-
     Friend Function Fields(ParamArray pairs As String()) As Dictionary(Of String, String)
         Dim all As New Dictionary(Of String, String)
         For i = 0 To pairs.Length - 2 Step 2
@@ -64,7 +60,7 @@ Public Class AdminContentTests
     <Fact>
     Public Sub TheAdminSavesAPagesTextAndChangesItsPictures()
         Dim admin = LoginTests.LogIn("admin", "admin")
-        Dim name = Unique("pg")
+        Dim name = Site.Unique("pg")
         Dim id = NewPage(admin, "42", name)
         Dim url = "admins/MgrContent.aspx?Level=1&ID=" & id
         admin.GetPage(url)
@@ -96,7 +92,7 @@ Public Class AdminContentTests
     <Fact>
     Public Sub TheAdminAddsEditsAndDeletesAPagesContactsAndLinks()
         Dim admin = LoginTests.LogIn("admin", "admin")
-        Dim name = Unique("pc")
+        Dim name = Site.Unique("pc")
         admin.GetPage("admins/MgrContent.aspx?Level=1&ID=" & NewPage(admin, "42", name))
         admin.Click("AddRelContact1$btnSave", Fields("AddRelContact1$txtHeading", "Office " & name, "AddRelContact1$txtInfo", "555-0100"))
         Dim page = admin.Click("AddRelContact1$btnSave", Fields("AddRelContact1$txtHeading", "Coach " & name, "AddRelContact1$txtInfo", "coach@example.org"))
@@ -124,10 +120,10 @@ Public Class AdminContentTests
     <Fact>
     Public Sub TheNavigationReachesFourLevelsAndManageLinksOpensTheLinkManager()
         Dim admin = LoginTests.LogIn("admin", "admin")
-        Dim a = NewPage(admin, "42", Unique("na"))
-        Dim b = NewPage(admin, a, Unique("nb"))
-        Dim c = NewPage(admin, b, Unique("nc"))
-        Dim d = NewPage(admin, c, Unique("nd"))
+        Dim a = NewPage(admin, "42", Site.Unique("na"))
+        Dim b = NewPage(admin, a, Site.Unique("nb"))
+        Dim c = NewPage(admin, b, Site.Unique("nc"))
+        Dim d = NewPage(admin, c, Site.Unique("nd"))
         Dim page = admin.GetPage("admins/MgrContent.aspx?ID=42")
         Assert.Contains("href=""MgrContent.aspx?Level=1&amp;ID=" & a & """", page)
         Assert.Contains("return OpenWindow(42);", page)
@@ -149,7 +145,7 @@ Public Class AdminContentTests
     <Fact>
     Public Sub SavingAPageInOneSharedTreeCopiesThatTreeOverTheOther()
         Dim admin = LoginTests.LogIn("admin", "admin")
-        Dim name = Unique("sh")
+        Dim name = Site.Unique("sh")
         Try
             Dim page268 = NewPage(admin, "268", name)
             NewPage(admin, page268, name & " child")
@@ -173,14 +169,14 @@ Public Class AdminContentTests
 
     ''' <summary>A class page: a new sibling of the seeded class page 100 becomes a class too.</summary>
     Private Shared Function NewClass(admin As Site) As String
-        Return NewPage(admin, "1", Unique("class"))
+        Return NewPage(admin, "1", Site.Unique("class"))
     End Function
 
     <Fact>
     Public Sub AClassPageTakesItsTeacherAndLeadsToItsCalendar()
         Dim admin = LoginTests.LogIn("admin", "admin")
         Dim classId = NewClass(admin)
-        Dim teacher = Unique("t")
+        Dim teacher = Site.Unique("t")
         Site.Sql("INSERT INTO as_Teachers (LoginName, Password, FirstName, LastName) VALUES ('" & teacher & "', 'pw', 'Ann', '" & teacher & "')")
         Dim url = "admins/MgrContent.aspx?Level=2&ID=" & classId
         admin.GetPage(url)
@@ -200,7 +196,7 @@ Public Class AdminContentTests
     Public Sub TheAdminWritesAClassAssignmentAndDeletesItFromTheClassList()
         Dim admin = LoginTests.LogIn("admin", "admin")
         Dim classId = NewClass(admin)
-        Dim title = Unique("hw")
+        Dim title = Site.Unique("hw")
         admin.GetPage("admins/MgrContent.aspx?Level=2&ID=" & classId)
         PostBack(admin, "lnkClassAssignments")
         Assert.Equal("/admins/ClassAssignments.aspx", admin.LastUrl)

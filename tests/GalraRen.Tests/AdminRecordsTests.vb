@@ -3,17 +3,13 @@ Imports Xunit
 
 ''' <summary>The admin's views of the records the public forms store, and the technology survey report.</summary>
 Public Class AdminRecordsTests
-    Private Shared Function Mark() As String
-        Return Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
-
     Private Shared Function Label(page As String, id As String) As String
         Return Regex.Match(page, "<span id=""[^""]*_" & id & """>([^<]*)</span>").Groups(1).Value
     End Function
 
     <Fact>
     Public Sub TheCensusViewShowsAHouseholdEnteredThroughTheCensusForm()
-        Dim name = "Census" & Mark()
+        Dim name = "Census" & Site.Unique("")
         Dim visitor As New Site()
         visitor.GetPage("CensusForm.aspx")
         Dim fields As New Dictionary(Of String, String) From {
@@ -36,7 +32,7 @@ Public Class AdminRecordsTests
 
     <Fact>
     Public Sub ThePicnicViewShowsAReservationOfSomeoneWhoIsNoAlumnus()
-        Dim name = "Picnic" & Mark()
+        Dim name = "Picnic" & Site.Unique("")
         Dim visitor As New Site()
         visitor.GetPage("PicnicForm.aspx")
         Dim fields As New Dictionary(Of String, String) From {
@@ -56,7 +52,7 @@ Public Class AdminRecordsTests
 
     <Fact>
     Public Sub TheAlumniViewShowsAnAlumnusEnteredThroughTheAlumniForm()
-        Dim name = "Alumnus" & Mark()
+        Dim name = "Alumnus" & Site.Unique("")
         Dim visitor As New Site()
         visitor.GetPage("AlumniForm.aspx")
         Dim fields As New Dictionary(Of String, String) From {
@@ -78,7 +74,7 @@ Public Class AdminRecordsTests
     <Fact>
     Public Sub TheVolunteerViewShowsAParentsOfferWithItsTasksAndTimes()
         ' No page takes volunteer offers: the record is typed in.
-        Dim name = "Volunteer" & Mark()
+        Dim name = "Volunteer" & Site.Unique("")
         Dim id = Site.Sql("INSERT INTO as_Parent_Volunteer (FirstName, LastName, Address, City, State, ZipPostalCode, Phone, Wireless, Email, comments, " &
                           "HomeFolders, timeHomeFolders, LunchRoom, timeLunchRoom, BookFair) VALUES ('Vera', '" & name & "', '1 Main Street', 'Springfield', " &
                           "'IL', '62701', '555-0100', '555-0101', 'vera@example.org', 'Happy to help', 1, 'Tuesday', 1, 'Friday', 1); SELECT LAST_INSERT_ID()").Trim()

@@ -5,13 +5,9 @@ Imports Xunit
 ''' <summary>G09: what a visitor sees of a class: its assignments and its files, as the teacher
 ''' wrote and uploaded them through the teachers' pages.</summary>
 Public Class ClassViewTests
-    Private Shared Function Unique(prefix As String) As String
-        Return prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
-
     ''' <summary>A new class page with its teacher, logged in; returns the teacher and the class page ID.</summary>
     Private Shared Function NewClass() As Tuple(Of Site, String)
-        Dim name = Unique("c")
+        Dim name = Site.Unique("c")
         Dim classId = Site.Sql("INSERT INTO as_Pages (PageName, BodyHeading, ParentID, PageType) VALUES ('" & name & "', '" & name & "', 1, 'Class'); SELECT LAST_INSERT_ID()").Trim()
         Site.Sql("INSERT INTO as_Teachers (LoginName, Password) VALUES ('" & name & "', 'pw'); INSERT INTO as_Teachers_Classes VALUES ('" & name & "', " & classId & ")")
         Dim teacher As New Site()
@@ -72,7 +68,7 @@ Public Class ClassViewTests
     <Fact>
     Public Sub AVisitorOpensOneAssignmentAndItsAttachment()
         Dim made = NewClass()
-        Dim title = Unique("Essay")
+        Dim title = Site.Unique("Essay")
         Dim id = Assign(made.Item1, title, "English", "<p>Read <b>chapter 2</b></p>", "notes.txt")
         Dim visitor As New Site()
         Dim page = visitor.GetPage("ViewClassAssignment.aspx?ID=" & made.Item2 & "&AsignID=" & id)
@@ -93,11 +89,11 @@ Public Class ClassViewTests
         Dim teacher = made.Item1
         teacher.GetPage("Teachers/TeachersFileManager.aspx")
         Dim folderId = Regex.Match(teacher.LastPage, "<option value=""(\d+)"">Class documents</option>").Groups(1).Value
-        Dim document = Unique("Handout")
+        Dim document = Site.Unique("Handout")
         teacher.Upload(New Dictionary(Of String, String) From {{"dirid", folderId}, {"display_name1", document}, {"upload_files", "Upload"}},
             {Tuple.Create("uploadedFile1", "handout.txt", Encoding.UTF8.GetBytes("handout text"))})
         teacher.GetPage("Teachers/ClassCalender.aspx")
-        Dim calendar = Unique("Schedule")
+        Dim calendar = Site.Unique("Schedule")
         teacher.Upload(New Dictionary(Of String, String) From {{"display_name1", calendar}, {"upload_files", "Upload"}},
             {Tuple.Create("uploadedFile1", "schedule.txt", Encoding.UTF8.GetBytes("December schedule"))})
 

@@ -35,7 +35,7 @@ Public Class LinkManagerTests
     <Fact>
     Public Sub TheLinkManagerAddsEditsMovesAndDeletesAPagesChildren()
         Dim admin = LoginTests.LogIn("admin", "admin")
-        Dim tag = Unique("l")
+        Dim tag = Site.Unique("l")
         Dim parent = NewPage(admin, "42", tag)
         ' A page without children opens with an empty list.
         Dim page = admin.GetPage("admins/linkmgr.aspx?ID=" & parent)
@@ -74,7 +74,7 @@ Public Class LinkManagerTests
     <Fact>
     Public Sub MgrLinksPagesSortsEditsAndDeletesTheCheckedLinks()
         Dim admin = LoginTests.LogIn("admin", "admin")
-        Dim tag = Unique("m")
+        Dim tag = Site.Unique("m")
         Dim parent = NewPage(admin, "42", tag)
         admin.GetPage("admins/MgrLinks.aspx?ID=" & parent)
         For i = 0 To 10

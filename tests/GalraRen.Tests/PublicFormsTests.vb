@@ -2,10 +2,6 @@ Imports Xunit
 
 ''' <summary>G05 to G08: the visitors' forms save their row, mail the admin's list and tell their host page.</summary>
 Public Class PublicFormsTests
-    Private Shared Function Unique(prefix As String) As String
-        Return prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
-
     ''' <summary>Opens the page and clicks its button with the given fields, each named inside the control.</summary>
     Private Shared Function Submit(url As String, control As String, button As String, fields As Dictionary(Of String, String)) As String
         Dim browser As New Site()
@@ -24,7 +20,7 @@ Public Class PublicFormsTests
 
     <Fact>
     Public Sub TheCensusPageSavesTheHouseholdWithItsChildrenAndMailsTheCensusList()
-        Dim name = Unique("Census")
+        Dim name = Site.Unique("Census")
         Submit("Census.aspx", "", "btnSave", New Dictionary(Of String, String) From {
             {"txtLName", name}, {"txtFName1", "Ann"}, {"rblGraduate1", "True"}, {"txtYrGraduate1", "1990"}, {"txtMarital1", "Married"},
             {"txtFName2", "Bob"}, {"txtEmployment2", "Bakery"}, {"rblGraduate2", "False"}, {"txtYrGraduate2", "1988"}, {"txtMarital2", "Married"},
@@ -38,7 +34,7 @@ Public Class PublicFormsTests
 
     <Fact>
     Public Sub TheCensusFormNeedsALastNameAndSavesChildrenWithAnAge()
-        Dim first = Unique("First")
+        Dim first = Site.Unique("First")
         Dim fields As New Dictionary(Of String, String) From {
             {"CensusForm1$txtFName1", first}, {"CensusForm1$txtJobTitle1", "Clerk"}, {"CensusForm1$rblGraduate1", "True"}, {"CensusForm1$txtYrGraduate1", "1990"},
             {"CensusForm1$rblGraduate2", "False"}, {"CensusForm1$rblRemove", "False"}, {"CensusForm1$chkLeftParish", "on"}, {"CensusForm1$txtReason", "Moved away"},
@@ -51,7 +47,7 @@ Public Class PublicFormsTests
         Assert.Equal("0", Count("as_Census", "FName1 = '" & first & "'"))
 
         ' The visitor adds the last name and sends the form again.
-        Dim name = Unique("Census")
+        Dim name = Site.Unique("Census")
         fields("CensusForm1$txtLName") = name
         page = browser.Click("CensusForm1$btnSave", fields)
         Assert.Contains("<span id=""lblMessage"">Thank you: your census form was saved.</span>", page)
@@ -70,7 +66,7 @@ Public Class PublicFormsTests
 
     <Fact>
     Public Sub TheAlumniFormChecksItsFieldsSavesAndMailsTheAlumniList()
-        Dim name = Unique("Alumna")
+        Dim name = Site.Unique("Alumna")
         Dim fields = Alumni(name)
         fields("txtHighSchool") = ""
         Dim page = Submit("AlumniForm.aspx", "AlumniForm1$", "btnSave", fields)
@@ -97,7 +93,7 @@ Public Class PublicFormsTests
 
     <Fact>
     Public Sub ThePicnicFormChecksWhatItsAnswersNeedSavesAndMailsThePicnicList()
-        Dim name = Unique("Picnic")
+        Dim name = Site.Unique("Picnic")
         For Each missing In {"txtNoAttendingChild", "txtGraduationYear", "txtPosYears"}
             Dim fields = Picnic(name)
             fields(missing) = ""
@@ -118,7 +114,7 @@ Public Class PublicFormsTests
 
     <Fact>
     Public Sub TheTechnologySurveyNeedsEveryAnswerSavesTheChosenTextsAndMailsTheSurveyList()
-        Dim name = Unique("Survey")
+        Dim name = Site.Unique("Survey")
         Dim answers As New Dictionary(Of String, String) From {
             {"txtFirstName", "Sam"}, {"txtLastName", name}, {"Q1", "rdbQ11"}, {"Q2", "rdbQ22"}, {"Q3", "rdbQ33"}, {"txtrecomendation", "More ""laptops"""}}
         Assert.Contains("<span id=""lblMessage"">Your survey was not saved.</span>", Submit("Technology_Servey.aspx", "Servey1$", "btnPostServey", answers))

@@ -9,7 +9,7 @@ Public Class PublicPagesTests
     <Fact>
     Public Sub TheHomePagesShowTitleSloganAndTheFourNewestHomeNews()
         Dim admin As New Site()
-        Dim mark = Unique("n")
+        Dim mark = Site.Unique("n")
         Dim longTitle = mark & " " & New String("x"c, 60)
         ' Five home items, newer than any other news; a newer church item and a newer disabled one.
         Dim items = {mark & " one", "home", mark & " two", "both", mark & " three", "home", longTitle, "home", mark & " five", "home", mark & " church", "church", mark & " off", "home"}
@@ -39,7 +39,7 @@ Public Class PublicPagesTests
     <Fact>
     Public Sub Default1ShowsTheQuickLinksTheNewsPictureAndTheWelcomeText()
         Dim admin = LoginTests.LogIn("admin", "admin")
-        Dim mark = Unique("q")
+        Dim mark = Site.Unique("q")
         ' The quick links are the children of page 29; the welcome texts have no page that writes them.
         Dim quickLinks = {NewPage(admin, "29", mark & " times"), NewPage(admin, "29", mark & " web", "www." & mark & ".example", "External")}
         admin.GetPage("admins/News.aspx")
@@ -63,7 +63,7 @@ Public Class PublicPagesTests
     <Fact>
     Public Sub TheMenuListsTheFixedSectionsWithTheirMenuChildren()
         Dim admin = LoginTests.LogIn("admin", "admin")
-        Dim mark = Unique("m")
+        Dim mark = Site.Unique("m")
         Dim made = {NewPage(admin, "28", mark & " life", menu:=True), NewPage(admin, "28", mark & " web", "www." & mark & ".example", "External", True),
                     NewPage(admin, "8153", mark & " prep", menu:=True), NewPage(admin, "28", mark & " hidden")}
         Dim menu As String
@@ -86,7 +86,7 @@ Public Class PublicPagesTests
     <Fact>
     Public Sub AContentPageShowsItsTextPicturesContactsLinksAndNavigation()
         Dim admin = LoginTests.LogIn("admin", "admin")
-        Dim name = Unique("Youth")
+        Dim name = Site.Unique("Youth")
         Dim parent = NewPage(admin, "28", name)
         Dim sibling = NewPage(admin, "28", name & " sib")
         Dim child = NewPage(admin, parent, name & " child")
@@ -122,10 +122,10 @@ Public Class PublicPagesTests
     <Fact>
     Public Sub TheHeaderShowsTheBulletinInTheChurchSectionAndTheSmsLoginElsewhere()
         Dim admin = LoginTests.LogIn("admin", "admin")
-        Dim church = New Site().GetPage("main.aspx?ID=" & NewPage(admin, NewPage(admin, "28", Unique("Music")), Unique("Choir")) & "&Level=2")
+        Dim church = New Site().GetPage("main.aspx?ID=" & NewPage(admin, NewPage(admin, "28", Site.Unique("Music")), Site.Unique("Choir")) & "&Level=2")
         Assert.Contains("<a id=""ClientTopPageNew1_smslogin"" href=""http://www.thecatholicdirectory.com/directory.cfm?fuseaction=display_site_info&amp;siteid=58620"">WEEKLY&nbsp;BULLETIN</a>", church)
         Assert.Contains("<td id=""ClientTopPageNew1_AlumniTD"" style=""display:none;;"">", church)
-        Dim school = New Site().GetPage("main.aspx?ID=" & NewPage(admin, "3", Unique("Admissions")) & "&Level=1")
+        Dim school = New Site().GetPage("main.aspx?ID=" & NewPage(admin, "3", Site.Unique("Admissions")) & "&Level=1")
         Assert.Contains("<a id=""ClientTopPageNew1_smslogin"" href=""http://parish-sms.example"">SMS&nbsp;LOGIN</a>", school)
         Assert.Contains("<td id=""ClientTopPageNew1_AlumniTD""><a href=""AlumniForm.aspx"">", school)
     End Sub
@@ -133,7 +133,7 @@ Public Class PublicPagesTests
     <Fact>
     Public Sub TheCounterShowsThePagesHits()
         Dim admin = LoginTests.LogIn("admin", "admin")
-        Dim page = NewPage(admin, "28", Unique("Counted"))
+        Dim page = NewPage(admin, "28", Site.Unique("Counted"))
         ' No page records a hit.
         Site.Sql("INSERT INTO as_BannerHits (Page_ID) VALUES (" & page & "), (" & page & "), (" & page & ")")
         Assert.Contains("Hit Counts for this page: 00000003", admin.GetPage("admins/MgrContent.aspx?Level=1&ID=" & page))

@@ -3,10 +3,6 @@ Imports Xunit
 
 ''' <summary>The events calendars: Schedulers/default.aspx (page 430) and Schedulers/RFCalendar.aspx (page 261).</summary>
 Public Class SchedulerCalendarTests
-    Private Shared Function Unique(prefix As String) As String
-        Return prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
-
     Private Shared Function AddEvent(browser As Site, details As String) As String
         Return browser.Click("AddEvent1$btnSave", New Dictionary(Of String, String) From {{"AddEvent1$txtEventMsg", details}})
     End Function
@@ -36,7 +32,7 @@ Public Class SchedulerCalendarTests
         browser.Post(New Dictionary(Of String, String) From {{"__EVENTTARGET", "ECalender"},
             {"__EVENTARGUMENT", Regex.Match(browser.LastPage, "__doPostBack\('ECalender','(\d+)'\)"" style=""[^""]*"">" & day & "</a>").Groups(1).Value}})
         Assert.Contains("cannot be left empty", AddEvent(browser, " "))
-        Dim first = Unique("A"), second = Unique("B"), third = Unique("C")
+        Dim first = Site.Unique("A"), second = Site.Unique("B"), third = Site.Unique("C")
         AddEvent(browser, first)
         AddEvent(browser, second)
         Dim page = AddEvent(browser, third)
@@ -60,7 +56,7 @@ Public Class SchedulerCalendarTests
         Next
         Dim year = (Today.Year + 1).ToString()
         Assert.Matches("January " & year & "|" & year & " January", browser.LastPage)
-        Dim details = Unique("N")
+        Dim details = Site.Unique("N")
         Assert.Matches(Preview(details), AddEvent(browser, details))
         DeleteEvents(browser, details)
     End Sub
@@ -68,7 +64,7 @@ Public Class SchedulerCalendarTests
     <Fact>
     Public Sub TheRFCalendarUserKeepsItsOwnCalendarAndLogsOut()
         Dim browser = LoginTests.LogIn("rfcadmin", "rfcalendar")
-        Dim details = Unique("R")
+        Dim details = Site.Unique("R")
         Assert.Matches(Listed(details), AddEvent(browser, details))
         Assert.DoesNotContain(details, LoginTests.LogIn("scheduleadmin", "schedule").LastPage)
         Assert.DoesNotContain(details, DeleteEvents(browser, details))

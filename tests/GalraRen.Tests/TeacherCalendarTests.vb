@@ -23,7 +23,7 @@ Public Class TeacherCalendarTests
         browser.GetPage("Teachers/ClassCalender.aspx")
         ' Days 15 to 21 appear once in a month's view.
         Navigate(browser, "__doPostBack\('ECalender','(\d+)'\)"" style=""[^""]*"">" & New Random().Next(15, 22) & "</a>")
-        Dim first = TeacherFilesTests.Unique("A"), second = TeacherFilesTests.Unique("B")
+        Dim first = Site.Unique("A"), second = Site.Unique("B")
         AddEvent(browser, first)
         Dim page = AddEvent(browser, second)
         Assert.Matches(Preview(first), page)
@@ -45,7 +45,7 @@ Public Class TeacherCalendarTests
         Next
         Dim year = (Today.Year + 1).ToString()
         Assert.Matches("January " & year & "|" & year & " January", browser.LastPage)
-        Dim details = TeacherFilesTests.Unique("N")
+        Dim details = Site.Unique("N")
         Assert.Matches(Preview(details), AddEvent(browser, details))
     End Sub
 
@@ -53,7 +53,7 @@ Public Class TeacherCalendarTests
     Public Sub ATeacherUploadsACalendarFileDownloadsAndDeletesIt()
         Dim browser = TeacherFilesTests.NewTeacher()
         browser.GetPage("Teachers/ClassCalender.aspx")
-        Dim name = TeacherFilesTests.Unique("Schedule")
+        Dim name = Site.Unique("Schedule")
         Dim page = browser.Upload(New Dictionary(Of String, String) From {{"display_name1", name}, {"upload_files", "Upload"}},
             {Tuple.Create("uploadedFile1", "schedule.txt", Encoding.UTF8.GetBytes("December schedule"))})
         Dim id = TeacherFilesTests.FileId(page, name)

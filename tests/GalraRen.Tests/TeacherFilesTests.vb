@@ -4,13 +4,9 @@ Imports Xunit
 
 ''' <summary>Teachers/TeachersFileManager.aspx and Teachers/add_files.aspx: the teachers' shared folders, files kept per class.</summary>
 Public Class TeacherFilesTests
-    Friend Shared Function Unique(prefix As String) As String
-        Return prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
-
     ''' <summary>A teacher of a new class page, logged in: the class starts without files or events.</summary>
     Friend Shared Function NewTeacher() As Site
-        Dim name = Unique("t")
+        Dim name = Site.Unique("t")
         Dim classId = Site.Sql("INSERT INTO as_Pages (PageName, BodyHeading, ParentID, PageType) VALUES ('" & name & "', '" & name & "', 1, 'Class'); SELECT LAST_INSERT_ID()").Trim()
         Site.Sql("INSERT INTO as_Teachers (LoginName, Password) VALUES ('" & name & "', 'pw'); INSERT INTO as_Teachers_Classes VALUES ('" & name & "', " & classId & ")")
         Return LoginTests.LogIn(name, "pw")
@@ -29,7 +25,7 @@ Public Class TeacherFilesTests
         Dim browser = NewTeacher()
         Dim page = browser.GetPage("Teachers/TeachersFileManager.aspx")
         Dim folderId = Regex.Match(page, "<option value=""(\d+)"">Class documents</option>").Groups(1).Value
-        Dim named = Unique("Named"), plain = Unique("plain") & ".txt"
+        Dim named = Site.Unique("Named"), plain = Site.Unique("plain") & ".txt"
         page = browser.Upload(New Dictionary(Of String, String) From {{"dirid", folderId}, {"display_name1", named}, {"display_name2", ""}, {"upload_files", "Upload"}},
             {File("uploadedFile1", "first.txt", "first file"), File("uploadedFile2", plain, "second file")})
         Assert.Equal("/Teachers/TeachersFileManager.aspx", browser.LastUrl)
@@ -45,11 +41,11 @@ Public Class TeacherFilesTests
 
     <Fact>
     Public Sub AddFilesFillsTheChosenFolderAndDeletingTheFolderTakesItsFilesAlong()
-        Dim folder = Unique("Folder")
+        Dim folder = Site.Unique("Folder")
         Dim folderId = Site.Sql("INSERT INTO as_DocumentDirs (name, description, DirType) VALUES ('" & folder & "', '', 'teachers'); SELECT LAST_INSERT_ID()").Trim()
         Dim browser = NewTeacher()
         browser.GetPage("Teachers/add_files.aspx?id=" & folderId)
-        Dim name = Unique("Doc")
+        Dim name = Site.Unique("Doc")
         Dim page = browser.Upload(New Dictionary(Of String, String) From {{"display_name1", name}, {"upload_files", "Upload"}}, {File("uploadedFile1", "doc.txt", "folder file")})
         Assert.Equal("/Teachers/TeachersFileManager.aspx", browser.LastUrl)
         Assert.Matches(folder & "</b> \(1 files\)(?:(?!</b>)[\s\S])*>" & name & "</a>", page)
