@@ -74,11 +74,11 @@ Public Class Site
         Return Keep(client.PostAsync(LastUrl, content).Result)
     End Function
 
-    ''' <summary>Runs SQL on the site's database through the mariadb client and returns what it prints (tab-separated rows).</summary>
     Public Shared Function Unique(prefix As String) As String
         Return prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
     End Function
 
+    ''' <summary>Runs SQL on the site's database through the mariadb client and returns what it prints (tab-separated rows).</summary>
     Public Shared Function Sql(statement As String) As String
         Dim socket = IO.Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "..", ".run", "mysqld.sock")
         Dim info As New Diagnostics.ProcessStartInfo("mariadb", {"--socket=" & socket, "-uroot", "-N", "-B", "galraren", "-e", statement}) With {.RedirectStandardOutput = True}

@@ -4,7 +4,9 @@
 <h1>Teachers' files</h1>
 <asp:DataList id="Directory_listing" runat="server" />
 <table border="1">
-<% While resultDirs.Read() %>
+<% ' A postback lists nothing: its Response.Redirect ends it, though Mono at times renders it on.
+   If resultDirs IsNot Nothing Then
+   While resultDirs.Read() %>
 <tr><td><b><%= resultDirs("name") %></b> (<%= getFileCount(resultDirs("id")) %> files)
  <a href="add_files.aspx?id=<%= resultDirs("id") %>">Add files</a>
  <a href="TeachersFileManager.aspx?del_dir=<%= resultDirs("id") %>" onclick="return confirm('Delete this folder and its files?')">Delete folder</a></td></tr>
@@ -15,7 +17,8 @@
 <%   End While
      resultFiles.Close()
    End While
-   resultDirs.Close() %>
+   resultDirs.Close()
+   End If %>
 </table>
 <h2>Upload files</h2>
 <p>Folder: <asp:DropDownList id="dirid" runat="server" /></p>

@@ -4,7 +4,9 @@
 <h1>Admin files</h1>
 <asp:DataList id="Directory_listing" runat="server" />
 <table border="1">
-<% While resultDirs.Read() %>
+<% ' A postback lists nothing: its Response.Redirect ends it, though Mono at times renders it on.
+   If resultDirs IsNot Nothing Then
+   While resultDirs.Read() %>
 <tr><td><b><%= resultDirs("name") %></b> (<%= getFileCount(resultDirs("id")) %> files)
  <a href="AdminFileManager.aspx?del_dir=<%= resultDirs("id") %>" onclick="return confirm('Delete this folder and its files?')">Delete folder</a></td></tr>
 <%   getFiles(resultDirs("id"))
@@ -14,7 +16,8 @@
 <%   End While
      resultFiles.Close()
    End While
-   resultDirs.Close() %>
+   resultDirs.Close()
+   End If %>
 </table>
 <h2>New folder</h2>
 <p>Name: <asp:TextBox id="FolderNameTB" runat="server" />
