@@ -1,7 +1,9 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-''' <summary>The admin's views of the records the public forms store, and the technology survey report.</summary>
+''' <summary>The admin's views of the records the public forms store, and the technology survey report.
+''' The report counts every survey entry, so it runs apart from PublicFormsTests, which saves one.</summary>
+<Collection("survey entries")>
 Public Class AdminRecordsTests
     Private Shared Function Label(page As String, id As String) As String
         Return Regex.Match(page, "<span id=""[^""]*_" & id & """>([^<]*)</span>").Groups(1).Value

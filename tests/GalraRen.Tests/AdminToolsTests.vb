@@ -147,9 +147,9 @@ Public Class AdminToolsTests
     Public Sub AFolderNeedsAName()
         Dim browser = LoginTests.LogIn("admin", "admin")
         browser.GetPage("admins/AdminFileManager.aspx")
-        Dim before = Site.Sql("SELECT COUNT(*) FROM as_DocumentDirs")
+        Dim before = Site.Sql("SELECT COUNT(*) FROM as_DocumentDirs WHERE DirType = 'admin'")
         Assert.Contains("Folder name is required", browser.Click("NewFolderBtn", New Dictionary(Of String, String) From {{"FolderNameTB", "  "}, {"FolderDescTB", "no name"}}))
-        Assert.Equal(before, Site.Sql("SELECT COUNT(*) FROM as_DocumentDirs"))
+        Assert.Equal(before, Site.Sql("SELECT COUNT(*) FROM as_DocumentDirs WHERE DirType = 'admin'"))
     End Sub
 
     <Fact>

@@ -1,6 +1,7 @@
 Imports Xunit
 
 ''' <summary>G05 to G08: the visitors' forms save their row, mail the admin's list and tell their host page.</summary>
+<Collection("survey entries")>
 Public Class PublicFormsTests
     ''' <summary>Opens the page and clicks its button with the given fields, each named inside the control.</summary>
     Private Shared Function Submit(url As String, control As String, button As String, fields As Dictionary(Of String, String)) As String
