@@ -117,6 +117,7 @@ Public Class AddEvent
                 .Parameters("@EventDate").Value = _EventDate
                 If .Connection.State = ConnectionState.Closed Then .Connection.Open()
                 .ExecuteNonQuery()
+                If .Connection.State = ConnectionState.Open Then .Connection.Close()
             End With
             txtEventMsg.Text = ""
             ' Reached only after a successful insert. An exception skips both clearing the box and

@@ -62,9 +62,10 @@ Public Class AdminFileManager
                 l.Value = resultDirs("id")
                 dirid.Items.Add(l)
             End While
+            resultDirs.Close()
 
             getAllDirs()
-            getFilesCount()
+            getFilesCount().Close()
 
             If Not (Request.QueryString("del_file") = "") Then
                 DeleteFile(CType(Request.QueryString("del_file"), Integer))
@@ -171,6 +172,7 @@ Public Class AdminFileManager
 
                 End If
             End If
+            result.Close()
         Catch e As Exception
 
             Response.Write(e.ToString())
@@ -238,10 +240,12 @@ Public Class AdminFileManager
             If res.HasRows Then
                 While res.Read()
                     If (res("dirid") = dirid) Then
-                        Return res("total")
+                        getFileCount = res("total")
+                        Exit While
                     End If
                 End While
             End If
+            res.Close()
         End If
     End Function
 
@@ -436,4 +440,9 @@ Public Class AdminFileManager
 
     End Sub
 
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        If Not resultDirs Is Nothing Then
+            resultDirs.Close()
+        End If
+    End Sub
 End Class

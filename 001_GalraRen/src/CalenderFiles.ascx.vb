@@ -119,6 +119,7 @@ Public Class CalenderFiles
 
                 End If
             End If
+            dtr.Close()
         Catch ex As Exception
             Response.Write(ex.ToString())
         End Try

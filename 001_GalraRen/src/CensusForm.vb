@@ -283,6 +283,7 @@ Public MustInherit Class CensusForm
 
 
             End With
+            If conNews.State = ConnectionState.Open Then conNews.Close()
         Catch ex As Exception
             ' Any failure shows the exception text and ends the click without raising CensusAdded.
             ' No transaction wraps the inserts, so rows already written before the failure remain.

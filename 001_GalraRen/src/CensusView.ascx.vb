@@ -61,6 +61,7 @@ Public MustInherit Class CensusView
                 lblError.Text = "<BR><p align=center><span class=maintitle2><b>No census data found !</b></span></p><BR>"
                 lblError.Visible = True
                 pnlViewCensus.Visible = False
+                If cnData.State = ConnectionState.Open Then cnData.Close()
                 Exit Sub
             End If
 

@@ -331,4 +331,10 @@ Public Class ClassAssignment
     Private Sub lnkBack2eClass_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lnkBack2eClass.Click
         Response.Redirect("MgrContent.aspx?Level=2&ID=" & Session("ClassPageID").ToString)
     End Sub
+
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        If SqlConn.State = ConnectionState.Open Then
+            SqlConn.Close()
+        End If
+    End Sub
 End Class

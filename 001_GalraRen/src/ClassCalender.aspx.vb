@@ -218,6 +218,7 @@ Public Class ClassCalender
                     Response.WriteFile(filename)
                 End If
             End If
+            myDataReader.Close()
         Catch exc As Exception
 
             Response.Write(exc.ToString)

@@ -42,6 +42,7 @@ Public Class _default
             PageTitle = dr("PageName")
             Slogan = dr("BodyHeading")
             dr.Close()
+            If Conn.State = ConnectionState.Open Then Conn.Close()
             ' PageTitle and Slogan must be set before this bind so the binding expressions pick
             ' them up.
             Me.Page.DataBind()

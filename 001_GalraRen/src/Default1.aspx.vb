@@ -44,6 +44,7 @@ Public Class _default4
             PageTitle = dr("PageName")
             Slogan = dr("BodyHeading")
             dr.Close()
+            If PageConn.State = ConnectionState.Open Then PageConn.Close()
             ' PageTitle and Slogan are set before this call so the binding expressions see them.
             Me.Page.DataBind()
 
@@ -180,6 +181,7 @@ Public Class _default4
                 .Connection = Conn
                 WelcomeLbl.InnerText = .ExecuteScalar
             End With
+            If Conn.State = ConnectionState.Open Then Conn.Close()
 
         End If
     End Sub

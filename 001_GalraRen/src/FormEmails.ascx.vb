@@ -300,4 +300,10 @@ Partial Public MustInherit Class FormEmails
                 End With
         End Select
     End Sub
+
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        If conn.State = ConnectionState.Open Then
+            conn.Close()
+        End If
+    End Sub
 End Class

@@ -620,4 +620,7 @@ Public Class MgrLinks
 
   End Sub
 
+  Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+    If Me.SqlConn.State = ConnectionState.Open Then Me.SqlConn.Close()
+  End Sub
 End Class

@@ -439,4 +439,10 @@ Public Class MgrTechnologyServey
     Private Sub DG_Servey_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DG_Servey.SelectedIndexChanged
 
     End Sub
+
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        If Conn.State = ConnectionState.Open Then
+            Conn.Close()
+        End If
+    End Sub
 End Class

@@ -91,6 +91,7 @@ Public MustInherit Class PicnicView
                     lblError.Visible = True
                     ' Hiding the panel keeps the empty field labels out of the page.
                     pnlViewCensus.Visible = False
+                    If conn.State = ConnectionState.Open Then conn.Close()
                     Exit Sub
                 End If
             End With

@@ -373,5 +373,9 @@ Public Class RFCalendar
 
 #End Region
 
-
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        If SqlConn.State = ConnectionState.Open Then
+            SqlConn.Close()
+        End If
+    End Sub
 End Class

@@ -49,8 +49,9 @@ Public Class TeachersFileManager
                 item.Value = resultDirs("id")
                 dirid.Items.Add(item)
             End While
+            resultDirs.Close()
             getAllDirs()
-            getFilesCount()
+            getFilesCount().Close()
             If Request.QueryString("del_file") <> "" Then
                 DeleteFile(CInt(Request.QueryString("del_file")))
             End If
@@ -140,6 +141,7 @@ Public Class TeachersFileManager
                 End If
 
             End If
+            objDR.Close()
 
         Catch ex As Exception
 
@@ -197,9 +199,11 @@ Public Class TeachersFileManager
         res = getFilesCount()
         While res.Read
             If res("dirid") = dirid Then
-                Return res("total")
+                getFileCount = res("total")
+                Exit While
             End If
         End While
+        res.Close()
 
     End Function
 
@@ -327,5 +331,9 @@ Public Class TeachersFileManager
         End Try
     End Sub
 
-
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        If Not resultDirs Is Nothing Then
+            resultDirs.Close()
+        End If
+    End Sub
 End Class

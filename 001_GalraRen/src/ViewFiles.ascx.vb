@@ -78,6 +78,7 @@ Public Class ViewFiles
                 End If
 
             End If
+            dtr.Close()
 
         Catch e As Exception
             Response.Write(e.ToString())
@@ -143,6 +144,7 @@ Public Class ViewFiles
                 Exit Do
             End If
         Loop
+        dtr.Close()
         Return iCount
     End Function
 
@@ -177,7 +179,7 @@ Public Class ViewFiles
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Not Page.IsPostBack Then
             Call getAllDirs()
-            Call getFilesCount()
+            Call getFilesCount().Close()
             If Request.QueryString("down_file") <> "" Then
                 DownloadFile(CInt(Request.QueryString("down_file")))
                 Response.End()
@@ -185,4 +187,9 @@ Public Class ViewFiles
         End If
     End Sub
 
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        If Not resultDirs Is Nothing Then
+            resultDirs.Close()
+        End If
+    End Sub
 End Class

@@ -89,6 +89,7 @@ Public MustInherit Class AlumniView
                     lblError.Text = "<BR><p align=center><span class=maintitle2><b>No alumni record data found !</b></span></p><BR>"
                     lblError.Visible = True
                     pnlViewCensus.Visible = False
+                    If oConnection.State = ConnectionState.Open Then oConnection.Close()
                     Exit Sub
                 Else
                     ' Each value is encoded so markup stored in the record shows as text.

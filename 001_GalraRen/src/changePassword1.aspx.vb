@@ -19,6 +19,9 @@ Public Class changePassword1
     Protected WithEvents btnchangePassword As System.Web.UI.WebControls.Button
     Protected WithEvents lblmessage As System.Web.UI.WebControls.Label
     Protected WithEvents rfvConfirmpass As System.Web.UI.WebControls.RequiredFieldValidator
+    ' Opened by the login and password buttons, and closed in Page_Unload, since both may end in a
+    ' Response.Redirect.
+    Dim MyConnection As SqlConnection
 
 #Region " Web Form Designer Generated Code "
 
@@ -48,7 +51,6 @@ Public Class changePassword1
         Dim da As New SqlDataAdapter
         cnstring = ConfigurationSettings.AppSettings("sConnection")
 
-        Dim MyConnection As SqlConnection
         Try
             MyConnection = New SqlConnection(cnstring)
 
@@ -96,9 +98,12 @@ Public Class changePassword1
                         Response.Redirect("../Schedulers/default.aspx")
                     Else
                         lblMsg.Text = "Invalid username or password !"
+                        lblMsg.ToolTip = lblMsg.Text
+                        lblMsg.ForeColor = Color.Red
                     End If
                 ElseIf txtUserName.Text.ToLower.Trim = ConfigurationSettings.AppSettings("FRC_ID") AndAlso txtPassword.Text.Trim = ConfigurationSettings.AppSettings("FRC_Pass") Then
                     Session.Add("LoginType", "FRC")
+                    FormsAuthentication.RedirectFromLoginPage(txtUserName.Text, False)
                     Response.Redirect("../Schedulers/RFCalendar.aspx")
                 Else
 
@@ -148,12 +153,14 @@ Public Class changePassword1
     End Sub
 
     Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        If Not MyConnection Is Nothing Then
+            MyConnection.Close()
+        End If
     End Sub
 
     Private Sub btnchangePassword_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnchangePassword.Click
         Dim cmdcommand As SqlCommand
         Dim cnstring As String
-        Dim MyConnection As SqlConnection
         Dim ds As New DataSet
         'Create instance of DataAdapter
         Dim daid As New SqlDataAdapter

@@ -43,6 +43,7 @@ Public Class show_errors
 				DataGrid1.DataSource = ds
 				DataGrid1.DataBind()
 			End With
+			If conn.State = ConnectionState.Open Then conn.Close()
 		End If
 	End Sub
 

@@ -169,6 +169,20 @@ Public Class AdminToolsTests
     End Sub
 
     <Fact>
+    Public Sub TheNoticeEmailListsOpenedPastThePoolSizeLeaveTheSiteAnswering()
+        ' Each view reads 11 lists; the connection pool holds 100.
+        Dim browser As New Site()
+        For i = 1 To 110
+            browser.GetPage("admins/FormEmails.aspx")
+            Assert.Equal(Net.HttpStatusCode.OK, browser.Status)
+        Next
+        Dim watch = Diagnostics.Stopwatch.StartNew()
+        browser.GetPage("main.aspx?ID=28&Level=1")
+        Assert.Equal(Net.HttpStatusCode.OK, browser.Status)
+        Assert.InRange(watch.Elapsed.TotalSeconds, 0, 5)
+    End Sub
+
+    <Fact>
     Public Sub TheTeachersArePagedSortedAndTheCheckedOnesDeletedWithTheirPictures()
         Dim mark = Guid.NewGuid().ToString("N").Substring(0, 6)
         Dim pictures = IO.Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "..", "001_GalraRen", "src", "contents", "teachers")

@@ -375,8 +375,8 @@ namespace Tournamant
 						CellPhone.Text=dr["CellPhone"].ToString();
 						Signature.Text=dr["Signature"].ToString();
 						Button2.Text="Update";
-						conn.Close();
 					}
+					conn.Close();
 				}
 				catch(Exception)
 				{

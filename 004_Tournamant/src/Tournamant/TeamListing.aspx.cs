@@ -78,6 +78,7 @@ namespace Tournamant
 					TeamNaming.DataSource=dt;
 					TeamNaming.DataBind();
 				}
+				con.Close();
 			}
 			catch(Exception ex)
 			{

@@ -107,6 +107,7 @@ namespace Tournamant
 						NewRow[i]=MyReader.GetValue(i);
 					MyTable.Rows.Add(NewRow);
 				}
+				myConnection.Close();
 			}
 			catch(Exception) {}
 				return MyTable;
@@ -152,6 +153,7 @@ namespace Tournamant
 					counter++;
                     MyTable.Rows.Add(NewRow);
 				}
+				myConnection.Close();
 			}
 			catch(Exception) {}
 			return MyTable;

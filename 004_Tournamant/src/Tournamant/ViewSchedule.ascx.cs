@@ -74,6 +74,7 @@ namespace Tournamant{
 					k++;
 					dt.Rows.Add(dtrow);
 				}
+				con.Close();
 			}
 			catch(Exception){}
 			return dt;

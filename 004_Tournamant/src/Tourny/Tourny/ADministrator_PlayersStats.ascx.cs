@@ -91,6 +91,7 @@ namespace Tourny.Tourny{
 						PointsB.Text=dr["PointsTeamB"].ToString();
 						btnTeam.Text="Update";
 					}
+				con.Close();
 			}
 			catch(Exception ex)
 			{
