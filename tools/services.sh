@@ -73,7 +73,8 @@ load_schema() { # database files...
 }
 
 start_services() { # fresh|keep
-  mkdir -p "$RUN"
+  # The editor's file manager (003) works in Uploads/, which holds only what users upload.
+  mkdir -p "$RUN" "$ROOT/001_GalraRen/src/Uploads"
   start_database "$1" || return 1
   if [ -f "$ROOT/stubs/SqlServer/SqlServer.csproj" ]; then
     start_background sqlserver dotnet "$ROOT/stubs/SqlServer/bin/Release/net10.0/SqlServer.dll"

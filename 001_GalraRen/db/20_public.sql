@@ -104,7 +104,8 @@ DELIMITER //
 -- main.aspx's navigation for ?ID=&Level= (Level = the page's depth below its section).
 -- Result sets, in the order of the typed dsGetPageInfo: the page (GetPageFullInfo), the left
 -- navigation (Table1: the children of the page Level steps above it, so a section lists its
--- own children), the page again as the content page (Table2) and its related links (Table3).
+-- own children), the page again, or at Level 3 its parent, for the second navigation list and the
+-- contacts (Table2), and the page's related links (Table3).
 -- No code reads Table4 to Table11.
 CREATE PROCEDURE GetPageFullInfo(IN p_PageID INT, IN p_Level INT)
 BEGIN
@@ -119,7 +120,7 @@ BEGIN
   SELECT ID, PageName, Body, BodyHeading, TopPicture, RightPicture, ParentID
     FROM as_Pages WHERE ParentID = v_Nav ORDER BY ColumnOrder, ID;
   SELECT ID, PageName, Body, BodyHeading, TopPicture, RightPicture, ParentID
-    FROM as_Pages WHERE ID = p_PageID;
+    FROM as_Pages WHERE ID = IF(p_Level = 3, (SELECT ParentID FROM as_Pages WHERE ID = p_PageID), p_PageID);
   SELECT ID, Page_ID, LinkName, LinkURL, LinkPic
     FROM as_ContactLinks WHERE Page_ID = p_PageID ORDER BY ID;
 END //

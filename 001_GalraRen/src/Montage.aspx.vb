@@ -9,6 +9,7 @@ Public Class Calender
     Inherits System.Web.UI.Page
     Protected WithEvents SqlConn As System.Data.SqlClient.SqlConnection
     Protected WithEvents DL_SubPages As System.Web.UI.WebControls.DataList
+    Protected WithEvents DL_LinkPages As System.Web.UI.WebControls.DataList
     Protected WithEvents lblBodyHeading As System.Web.UI.WebControls.Label
     Protected WithEvents daGetPage As System.Data.SqlClient.SqlDataAdapter
     Protected WithEvents cmdGPFI_Select As System.Data.SqlClient.SqlCommand
@@ -199,7 +200,7 @@ Public Class Calender
         End If
     End Sub
 
-    Private Sub DL_LinkPages_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub DL_LinkPages_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DL_LinkPages.SelectedIndexChanged
 
     End Sub
 
@@ -207,7 +208,7 @@ Public Class Calender
     ''' This relies on the item template holding a LinkButton at Controls(1) and a LiteralControl at
     ''' Controls(2). Any other layout makes the casts throw.
     ''' </summary>
-    Private Sub DL_LinkPages_ItemCreated(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataListItemEventArgs)
+    Private Sub DL_LinkPages_ItemCreated(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataListItemEventArgs) Handles DL_LinkPages.ItemCreated
         Dim iPageID As Integer
         Dim drv As DataRowView = DirectCast(e.Item.DataItem, DataRowView)
 
@@ -344,7 +345,7 @@ Public Class Calender
         If SqlConn.State = ConnectionState.Open Then SqlConn.Close()
     End Sub
 
-    Private Sub DL_LinkPages_ItemCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataListCommandEventArgs)
+    Private Sub DL_LinkPages_ItemCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataListCommandEventArgs) Handles DL_LinkPages.ItemCommand
         If e.CommandName = "SubPageName" Then
             Response.Redirect("main.aspx?Level=2&ID=" & CStr(CInt(e.CommandArgument)))
         End If

@@ -14,7 +14,7 @@
 <asp:Panel id="pnlDetail" runat="server" Visible="False">
 <asp:Label id="lblDetails" runat="server" />
 <asp:Panel id="pnlAttachment" runat="server" Visible="False">
-Attachment: <asp:ImageButton id="imgbtnAttachement" runat="server" AlternateText="Attachment" />
+Attachment: <asp:ImageButton id="imgbtnAttachement" runat="server" ImageUrl="images/file.gif" AlternateText="Attachment" />
 <asp:LinkButton id="lnkAttachment" runat="server" />
 </asp:Panel>
 </asp:Panel>

@@ -7,5 +7,5 @@
 <tr><td>Submit by</td><td><asp:Label id="txtSubmitDate" runat="server" Text='<%# DsClassAssignments1.Tables(0).Rows(0)("SubmitDate") %>' /></td></tr>
 </table>
 <asp:Label id="lblDetails" runat="server" Text='<%# DsClassAssignments1.Tables(0).Rows(0)("AssignmentHTML") %>' />
-<p><asp:ImageButton id="imgbtnAttachement" runat="server" AlternateText="Attachment" />
+<p><asp:ImageButton id="imgbtnAttachement" runat="server" ImageUrl="images/file.gif" AlternateText="Attachment" />
 <asp:LinkButton id="lnkAttachment" runat="server" /></p>

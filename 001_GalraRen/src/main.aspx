@@ -9,6 +9,9 @@
 <table><tr><td valign="top">
 <asp:DataList id="DL_SubPages" runat="server" DataSource='<%# DsGetPageInfo1 %>' DataMember="Table1"><ItemTemplate>
 <asp:LinkButton id="lnkPage" runat="server" CssClass="nav1linkoff" CommandName="ParentPageName" CommandArgument='<%# DataBinder.Eval(Container.DataItem, "ID") %>' Text='<%# DataBinder.Eval(Container.DataItem, "PageName") %>' /></ItemTemplate></asp:DataList>
+<asp:DataList id="DL_LinkPages" runat="server" DataSource='<%# DsGetPageInfo1 %>' DataMember="Table2"><ItemTemplate>
+<asp:LinkButton id="lnkSubPage" runat="server" CssClass="nav2linkoff" CommandName="SubPageName" CommandArgument='<%# DataBinder.Eval(Container.DataItem, "ID") %>' Text='<%# DataBinder.Eval(Container.DataItem, "PageName") %>' />
+</ItemTemplate></asp:DataList>
 </td><td valign="top">
 <h1><asp:Label id="lblPageHeading" runat="server" Text='<%# DsGetPageforBinding1.Tables(0).Rows(0)("PageName") %>' /></h1>
 <h2><asp:Label id="lblBodyHeading" runat="server" /></h2>

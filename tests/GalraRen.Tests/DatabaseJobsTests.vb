@@ -3,12 +3,14 @@ Imports Xunit
 Public Class DatabaseJobsTests
     <Fact>
     Public Sub ShowErrorsListsTheNewestErrorsAndClearsThemAll()
-        Site.Sql("INSERT INTO as_Errors (DateTime, Page, ErrorMessage) VALUES (NOW(), 'a.aspx', 'Newest failure'), (NOW() - INTERVAL 1 DAY, 'b.aspx', 'Older failure')")
+        ' 21 errors, a day apart: the 20 newest are listed, newest first, and the oldest is not.
+        Site.Sql("INSERT INTO as_Errors (DateTime, Page, ErrorMessage) SELECT NOW() - INTERVAL seq DAY, 'a.aspx', CONCAT('Failure ', seq, '.') FROM seq_0_to_20")
         Dim browser As New Site()
         Dim page = browser.GetPage("admins/show_errors.aspx")
-        Assert.True(page.IndexOf("Newest failure") < page.IndexOf("Older failure"))
+        Assert.True(page.IndexOf("Failure 0.") < page.IndexOf("Failure 19."))
+        Assert.DoesNotContain("Failure 20.", page)
         page = browser.Click("btnClearErrors")
-        Assert.DoesNotContain("failure", page)
+        Assert.DoesNotContain("Failure", page)
         Assert.Equal("0", Site.Sql("SELECT COUNT(*) FROM as_Errors").Trim())
     End Sub
 

@@ -15,9 +15,13 @@ Public Class PlainPagesTests
 
     <Fact>
     Public Sub LogoutDropsTheSessionAndGoesToTheDefaultPage()
-        Dim browser As New Site(followRedirects:=False)
+        Dim browser = LoginTests.LogIn("admin", "admin")
+        browser.GetPage("admins/MgrContent.aspx?ID=28")
+        Assert.Equal("/admins/MgrContent.aspx?ID=28", browser.LastUrl)
         browser.GetPage("admins/default.aspx?action=logout")
-        Assert.Equal(Net.HttpStatusCode.Redirect, browser.Status)
-        Assert.Equal("/admins/default.aspx", browser.Location)
+        Assert.Equal("/admins/default.aspx", browser.LastUrl)
+        ' Without the session, the page editor sends the browser away.
+        browser.GetPage("admins/MgrContent.aspx?ID=28")
+        Assert.Equal("/admins/default.aspx", browser.LastUrl)
     End Sub
 End Class

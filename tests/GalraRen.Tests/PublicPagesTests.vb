@@ -120,6 +120,27 @@ Public Class PublicPagesTests
     End Sub
 
     <Fact>
+    Public Sub TheSecondNavigationListsTheChildPagesOfEachLevel()
+        Dim admin = LoginTests.LogIn("admin", "admin")
+        Dim name = Site.Unique("Choir")
+        Dim first = NewPage(admin, "28", name)
+        Dim second = NewPage(admin, first, name & " kids")
+        Dim third = NewPage(admin, second, name & " juniors")
+        Dim sibling = NewPage(admin, second, name & " seniors")
+        Dim browser As New Site()
+        Dim page = browser.GetPage("main.aspx?ID=" & first & "&Level=1")
+        Assert.Contains("<a href='main.aspx?Level=2&ID=" & second & "' class='nav3linkoff'>" & name & " kids</a>", page)
+        browser.Post(Fields("__EVENTTARGET", "DL_LinkPages$ctl00$lnkSubPage"))
+        Assert.Equal("/main.aspx?Level=2&ID=" & first, browser.LastUrl)
+        page = browser.GetPage("main.aspx?ID=" & second & "&Level=2")
+        Assert.Contains("<a href='main.aspx?Level=3&ID=" & third & "' class='nav3linkoff'>" & name & " juniors</a>", page)
+        ' At Level 3 the parent's children are listed, the requested one marked.
+        page = browser.GetPage("main.aspx?ID=" & third & "&Level=3")
+        Assert.Contains("<a href='main.aspx?Level=3&ID=" & third & "' class='nav3linkon'>" & name & " juniors</a><span class=nav3linkarrow>", page)
+        Assert.Contains("<a href='main.aspx?Level=3&ID=" & sibling & "' class='nav3linkoff'>" & name & " seniors</a>", page)
+    End Sub
+
+    <Fact>
     Public Sub TheHeaderShowsTheBulletinInTheChurchSectionAndTheSmsLoginElsewhere()
         Dim admin = LoginTests.LogIn("admin", "admin")
         Dim church = New Site().GetPage("main.aspx?ID=" & NewPage(admin, NewPage(admin, "28", Site.Unique("Music")), Site.Unique("Choir")) & "&Level=2")

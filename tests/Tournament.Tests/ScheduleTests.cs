@@ -62,7 +62,7 @@ public class ScheduleTests
         string late = Tourny.Unique("Final"), early = Tourny.Unique("Opener");
         Tourny.Team(site, one);
         Tourny.Team(site, two);
-        AddMatch(site, late, "2031-05-02 18:00");
+        var lateId = AddMatch(site, late, "2031-05-02 18:00");
         Assert.Contains("Saved", site.LastPage);
         AddMatch(site, early, "2031-05-01 10:00");
         Assert.True(site.LastPage.IndexOf(early) < site.LastPage.IndexOf(late));
@@ -73,8 +73,14 @@ public class ScheduleTests
         Assert.Equal(one, Selected(row, "TeamA"));
         Assert.Equal(two, Selected(row, "TeamB"));
 
+        // A match whose score was saved is deleted with its score.
+        site.Get("Tourny/Stats.aspx?MatchID=" + lateId);
+        var f = site.Form();
+        f["PlayersStats1$PointsA"] = "48"; f["PlayersStats1$PointsB"] = "55";
+        Assert.Contains("Updated", site.Click("PlayersStats1$btnTeam", f));
         Assert.Contains("Deleted", DeleteMatch(site, late));
         Assert.Null(Tourny.Row(site.LastPage, late));
+        Assert.Equal("", Tourny.Value(site.Get("Tourny/Stats.aspx?MatchID=" + lateId), "PointsB"));
         CleanUp(site, early, one, two);
     }
 
