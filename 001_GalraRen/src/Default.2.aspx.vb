@@ -295,6 +295,7 @@ Public Class Schedulers_Default
 
     End Sub
 
+
     Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
         If SqlConn.State = ConnectionState.Open Then
             SqlConn.Close()

@@ -331,6 +331,7 @@ Public Class TeachersFileManager
         End Try
     End Sub
 
+
     Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
         If Not resultDirs Is Nothing Then
             resultDirs.Close()

@@ -528,6 +528,7 @@ Public Class ViewCalender
 
 #End Region
 
+
     Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
         If SqlConn.State = ConnectionState.Open Then
             SqlConn.Close()

@@ -28,7 +28,7 @@ Public Class AdminNewsAndSloganTests
 
     <Fact>
     Public Sub ANewsItemIsAddedAndEditedAndTheNewsListAndTheHomePageShowIt()
-        Dim title = "Bake sale " & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim title = Site.Unique("Bake sale ")
         Dim browser As New Site()
         Dim id = AddNews(browser, title)
         Try
@@ -54,7 +54,7 @@ Public Class AdminNewsAndSloganTests
 
     <Fact>
     Public Sub ANewsItemIsDisabledEnabledAndDeletedFromTheNewsList()
-        Dim title = "Car wash " & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim title = Site.Unique("Car wash ")
         Dim browser As New Site()
         Dim id = AddNews(browser, title)
         Assert.Contains("action=disable&id=" & id & "'>Disable</a>", NewsRow(browser.LastPage, id))
@@ -113,7 +113,7 @@ End Class
 Public Class AdminToolsTests
     <Fact>
     Public Sub TheAdminMakesAFolderUploadsDownloadsAndDeletesFilesAndTheFolder()
-        Dim folder = "Forms " & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim folder = Site.Unique("Forms ")
         Dim browser = LoginTests.LogIn("admin", "admin")
         browser.GetPage("admins/AdminFileManager.aspx")
         Dim page = browser.Click("NewFolderBtn", New Dictionary(Of String, String) From {{"FolderNameTB", folder}, {"FolderDescTB", "Office forms"}})
@@ -154,7 +154,7 @@ Public Class AdminToolsTests
 
     <Fact>
     Public Sub TheAdminEditsANoticeEmailListAndACyoDropDownList()
-        Dim mark = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim mark = Site.Unique("")
         Dim browser As New Site()
         Dim census = Regex.Match(browser.GetPage("admins/FormEmails.aspx"), "id=""Census_txtEmails"">([^<]*)</textarea>").Groups(1).Value
         browser.Click("CYO$Update", New Dictionary(Of String, String) From {{"CYO$txtEmails", "cyo-" & mark & "@localhost"}})

@@ -30,7 +30,7 @@ Public Class ClassAssignmentTests
     <Fact>
     Public Sub TeacherCreatesReadsChangesAndRemovesAnAssignment()
         Dim site = Teacher()
-        Dim title = "Essay " & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim title = Site.Unique("Essay ")
         site.GetPage("Teachers/ClassAssignment.aspx")
         Dim page = Save(site, title, "English", "<p>Read <b>chapter 2</b></p>", "notes.txt")
         Dim url = site.LastUrl
@@ -66,7 +66,7 @@ Public Class ClassAssignmentTests
     <Fact>
     Public Sub TeacherPagesSortsAndDeletesCheckedAssignments()
         Dim site = Teacher()
-        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim tag = Site.Unique("")
         Dim subjects = Enumerable.Range(0, 11).Select(Function(i) tag & "-" & ChrW(97 + i)).ToList()
         Dim attachment As String = Nothing
         For i = 0 To 10

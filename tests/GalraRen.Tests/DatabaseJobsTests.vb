@@ -16,7 +16,7 @@ Public Class DatabaseJobsTests
 
     <Fact>
     Public Sub SiteSearchFindsPagesByAnyWordAndByAllWords()
-        Dim word = "w" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim word = Site.Unique("w")
         Site.Sql("INSERT INTO as_Pages (PageName, Body, BodyHeading, ParentID) VALUES ('Bake sale', 'The " & word & " bake sale helps the school library.', 'Bake sale', 1), ('Car wash', 'The " & word & " car wash is in May.', 'Car wash', 1)")
         Dim browser As New Site()
         browser.GetPage("SiteSearch.aspx")

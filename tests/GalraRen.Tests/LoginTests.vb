@@ -36,7 +36,7 @@ Public Class LoginTests
 
     <Fact>
     Public Sub ATeacherChangesItsPasswordOnlyWithTheRightOldOne()
-        Dim name = "t" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim name = Site.Unique("t")
         Site.Sql("INSERT INTO as_Teachers (LoginName, Password) VALUES ('" & name & "', 'old1'); INSERT INTO as_Teachers_Classes VALUES ('" & name & "', 100)")
         Try
             Dim browser = LogIn(name, "old1")
@@ -78,7 +78,7 @@ End Class
 Public Class AdminPasswordTests
     <Fact>
     Public Sub TheAdminPasswordChangesOnlyWithTheRightOldOneAndTheNextLoginNeedsTheNewOne()
-        Dim newPassword = "p" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim newPassword = Site.Unique("p")
         Try
             Dim browser As New Site()
             browser.GetPage("admins/changePassword1.aspx")
