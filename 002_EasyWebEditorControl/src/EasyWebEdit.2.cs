@@ -509,6 +509,9 @@ namespace EasyWebEditorControl {
 					if (this.Page.Request.Form[this.ClientID.ToString() + "paragraphon"].ToString() == "0") {
 						this.ParagraphOn = false;
 					}
+					else if (this.Page.Request.Form[this.ClientID.ToString() + "paragraphon"].ToString() == "1") {
+						this.ParagraphOn = true;
+					}
 				}
 				if (this.Page.Request.Form[this.ClientID.ToString() + "ishtmlmode"] != null) {
 					if (this.Page.Request.Form[this.ClientID.ToString() + "ishtmlmode"].ToString() == "1") {
