@@ -168,8 +168,8 @@ namespace EasyWebEditorControl
 					strCellSpacing = "Espacio entre celdas"; 
 					strEditTableProperties = "Editar propiedades de la tabla";
 					strEditCellProperties = "Editar propiedades de la celda";
-					strInsertColumnRight = "Insertar columna a la Izquierda";
-					strInsertColumnLeft = "Insertar columna a la Derecha";
+					strInsertColumnRight = "Insertar columna a la Derecha";
+					strInsertColumnLeft = "Insertar columna a la Izquierda";
 					strInsertRowAbove = "Insertar fila Arriba";
 					strInsertRowBelow = "Insertar fila Debajo";
 					strDeleteRow = "Eliminar fila";
@@ -2340,7 +2340,7 @@ namespace EasyWebEditorControl
 					// Hovering a swatch passes that cell to showColor along with the element named
 					// color, the preview row added above. Clicking calls this control's own
 					// doColor, whose name is prefixed with the control's client id.
-					ColorMenuRow += "<td style='height=" + ColorTableCellSize + ";' onMouseOver='parent.showColor(color,this)' onClick='parent." + this.ClientID.ToString() + "doColor(color)' style='background-color:#" + colours[i,x] + ";width=" + ColorTableCellSize + "'>&nbsp;</td>";
+					ColorMenuRow += "<td style='height=" + ColorTableCellSize + ";background-color:#" + colours[i,x] + ";width=" + ColorTableCellSize + "' onMouseOver='parent.showColor(color,this)' onClick='parent." + this.ClientID.ToString() + "doColor(color)'>&nbsp;</td>";
 				}
 
 				ColorMenuRow += "</tr>";
