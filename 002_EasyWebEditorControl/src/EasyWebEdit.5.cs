@@ -781,7 +781,7 @@ namespace EasyWebEditorControl {
 	    ClientScript += "{\n";
 		ClientScript += "\tvar sHTMLContent;\n";
 	    ClientScript += "  \tif (" + this.ClientID.ToString() + "isHTMLMode != bHTMLMode) {;\n";
-	    ClientScript += "  \t\t" + this.ClientID.ToString() + "isHTMLMode = bHTMLMode;\n";
+	    ClientScript += "  \t\t" + this.ClientID.ToString() + "isHTMLMode = bHTMLMode; isHTMLMode = bHTMLMode;\n";
 		ClientScript += "\t\tvar elActiveEditor = document.getElementById(actEditor);\n";
 	    ClientScript += "  \t\tif (" + this.ClientID.ToString() + "isHTMLMode){ \n";
 	    ClientScript += "  \t\t\tsHTMLContent=elActiveEditor.innerHTML;elActiveEditor.innerText=sHTMLContent; " +
