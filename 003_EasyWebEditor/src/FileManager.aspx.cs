@@ -113,7 +113,7 @@ namespace EasyWebEditor
 
 						string fullDir=Server.MapPath(_UploadDir+parDir);
 						DirectoryInfo Dir=new DirectoryInfo(fullDir);
-						if (Dir.Exists)
+						if (Dir.Exists && IsInUploadDir(fullDir))
 							ViewState["fpUploadFolderRelativePath"]=parDir;
 					}
 				}
@@ -217,7 +217,7 @@ namespace EasyWebEditor
 						strImgSrc=_UploadDir+ViewState["fpUploadFolderRelativePath"].ToString()+((DataRowView)e.Item.DataItem)["FileName"].ToString();
 						strModified="Modified: "+((DataRowView)e.Item.DataItem)["Modified"].ToString();
 						strFileSize="Size: "+GetFileSize((int)((DataRowView)e.Item.DataItem)["Size"]);
-						((LinkButton)e.Item.FindControl("lbView")).Attributes.Add("onmouseover","ShowDetails('"+strImgSrc+"', '"+strFileName+"', '"+strModified+"', '"+strFileSize+"');");
+						((LinkButton)e.Item.FindControl("lbView")).Attributes.Add("onmouseover","ShowDetails('"+JsEscape(strImgSrc)+"', '"+JsEscape(strFileName)+"', '"+JsEscape(strModified)+"', '"+JsEscape(strFileSize)+"');");
 						((LinkButton)e.Item.FindControl("lbView")).Attributes.Add("onmouseout","HideDetails()");
 					}                    
 					else
@@ -281,7 +281,7 @@ namespace EasyWebEditor
 					}
 				}
 			}   
-			else if (e.CommandName=="Del")
+			else if (e.CommandName=="Del" && _AllowDelete)
 			{
 				FileFolderName=((LinkButton)e.Item.FindControl("lbFileName")).Text;
 				switch (((WebControl)e.Item).Attributes["FSOType"])
@@ -290,7 +290,10 @@ namespace EasyWebEditor
 						FileInfo file=new FileInfo((Server.MapPath(_UploadDir+ViewState["fpUploadFolderRelativePath"].ToString()+FileFolderName)));
 						try
 						{
-							file.Delete();
+							if (!IsInUploadDir(file.FullName))
+								ReportError("Cannot delete the file.","The file must not be outside the upload directory.");
+							else
+								file.Delete();
 						}
 						catch
 						{
@@ -305,7 +308,10 @@ namespace EasyWebEditor
 								Server.MapPath(_UploadDir
 								+ViewState["fpUploadFolderRelativePath"].ToString()
 								+FileFolderName));
-							dir.Delete(true);
+							if (!IsInUploadDir(dir.FullName))
+								ReportError("Could not delete folder.","The folder must not be outside the upload directory.");
+							else
+								dir.Delete(true);
 						}
 						catch
 						{
@@ -315,7 +321,7 @@ namespace EasyWebEditor
 				}
 				showFiles();
 			}
-			else if (e.CommandName=="Rename") 
+			else if (e.CommandName=="Rename" && _AllowRename) 
 			{	
 				ViewState["PrevFileFolderName"]=((LinkButton)e.Item.Cells[1].Controls[1]).Text;
 				ViewState["EditItemIndex"]=e.Item.ItemIndex;
@@ -323,7 +329,7 @@ namespace EasyWebEditor
 				dgFSList.EditItemIndex=e.Item.ItemIndex;
 				showFiles();
 			}
-			else if (e.CommandName=="Update") 
+			else if (e.CommandName=="Update" && _AllowRename) 
 			{	
 				string newName=Request.Form[((TextBox)e.Item.Cells[1].Controls[1]).UniqueID];
 				string prevName=ViewState["PrevFileFolderName"].ToString();
@@ -408,6 +414,12 @@ namespace EasyWebEditor
 				|| target.StartsWith(root+System.IO.Path.DirectorySeparatorChar, StringComparison.OrdinalIgnoreCase);
 		}
 
+		private string JsEscape(string s)
+		{
+			if (s==null) return "";
+			return s.Replace("\\","\\\\").Replace("'","\\'").Replace("\"","\\\"").Replace("\r","\\r").Replace("\n","\\n").Replace("<","\\x3C").Replace(">","\\x3E");
+		}
+
 		private string AddSlashIfNotExist(string str)
 		{
 			if (str.LastIndexOf("/")!=str.Length-1)
@@ -436,7 +448,7 @@ namespace EasyWebEditor
 				StartupScript.Append("{\n");
 				StartupScript.Append("  var vCallerDocument = window.opener.document;\n  var vItem;\n");
 				StartupScript.Append("  vItem = vCallerDocument.getElementById('"+Request.QueryString["TextBoxID"]+"');\n");
-				StartupScript.Append("  vItem.value = '"+FileName+"';\n");
+				StartupScript.Append("  vItem.value = '"+JsEscape(FileName)+"';\n");
 				StartupScript.Append("}\n");
 				StartupScript.Append("window.close();\n");
 				StartupScript.Append("\n</script>");
@@ -628,7 +640,7 @@ namespace EasyWebEditor
 				{
 					DirectoryInfo myDir=new DirectoryInfo(Server.MapPath(_UploadDir+ViewState["fpUploadFolderRelativePath"].ToString()+"/"+NewFolderText.Text));
 					if (!IsInUploadDir(myDir.FullName))
-						ReportError("Cannot not create folder: "+NewFolderText.Text.ToString(),"The folder name must not point outside the upload directory");
+						ReportError("Cannot not create folder: "+JsEscape(NewFolderText.Text.ToString()),"The folder name must not point outside the upload directory");
 					else
 					{
 						myDir.Create();
@@ -637,7 +649,7 @@ namespace EasyWebEditor
 				}
 				catch
 				{
-					ReportError("Cannot not create folder: "+NewFolderText.Text.ToString(),"Ensure you have write permissions for the current directory");
+					ReportError("Cannot not create folder: "+JsEscape(NewFolderText.Text.ToString()),"Ensure you have write permissions for the current directory");
 				}
 			}
 		}

@@ -88,6 +88,14 @@ public class EditorTests
         site.Get(FileManager + $"/Uploads/{dir}/photo.gif");
         ClickRow(site, "photo.gif", "imbDel");
         Assert.Empty(Names(site));
+
+        // An apostrophe in the name must not end the script's string.
+        site.Upload(new Dictionary<string, string> { ["ibUpload.x"] = "1", ["ibUpload.y"] = "1" }, ("fileToUpload", "Ann's.gif", Gif));
+        Assert.Contains($"ShowDetails(&#39;/Uploads/{dir}/Ann\\&#39;s.gif&#39;, &#39;Ann\\&#39;s.gif&#39;", site.LastPage);
+        Assert.Contains($"vItem.value = '/Uploads/{dir}/Ann\\'s.gif';", ClickRow(site, "Ann's.gif", "lbFileName"));
+        site.Get(FileManager + $"/Uploads/{dir}/x.gif");
+        ClickRow(site, "Ann's.gif", "imbDel");
+        Assert.Empty(Names(site));
         site.Post(new Dictionary<string, string> { ["UpBtn.x"] = "1", ["UpBtn.y"] = "1" });
         ClickRow(site, dir, "imbDel");
         Assert.DoesNotContain(dir, Names(site));
