@@ -77,8 +77,19 @@ public class CoachSignUpTests
 
         var f = site.Form();
         f[prefix + "Grade"] = "8";
+        f[prefix + "Password"] = f[prefix + "ConfirmPassword"] = "pw"; // the password boxes come back empty
         f[Tourny.PlayerFields(site.LastPage, "PName")[1]] = "Bea Changed";
         Assert.Contains("Record Updated", site.Click(prefix + "Button2", f));
+
+        // Another coach who types this team's e-mail, without its password, changes nothing of it.
+        var other = new Site();
+        other.Get(url);
+        Tourny.SignUp(other, school + " other", prefix);
+        var g = other.Form();
+        g[prefix + "Email"] = Tourny.Value(site.LastPage, "Email");
+        g[prefix + "Password"] = g[prefix + "ConfirmPassword"] = "other";
+        Assert.Contains("Record not found or password does not match", other.Click(prefix + "Button2", g));
+        Tourny.DeleteTeam(site, school + " other");
 
         var row = Tourny.Row(site.Get("Tourny/TeamListing.aspx"), school);
         Assert.Contains("<td>8</td>", row);

@@ -334,13 +334,18 @@ namespace Tournamant
 					cmd.Parameters.Add(paramColl[13]);
                 
 				
-					string sqlQuery="update TournyCoaches set SchoolName=@SchoolName,Coach=@Coach,Grade=@Grade,AB=@AB,Address=@Address,City=@City,Zip=@Zip,HomePhone=@HomePhone,CellPhone=@CellPhone,ModificationDate=@ModificationDate,Signature=@Signature where Email=@EMail";
+					string sqlQuery="update TournyCoaches set SchoolName=@SchoolName,Coach=@Coach,Grade=@Grade,AB=@AB,Address=@Address,City=@City,Zip=@Zip,HomePhone=@HomePhone,CellPhone=@CellPhone,ModificationDate=@ModificationDate,Signature=@Signature where Email=@EMail and Password=@Password";
 
 					cmd.CommandText=sqlQuery;
 					cmd.CommandType=CommandType.Text;
 					con1.Open();
 					cmd.Connection=con1;
-					cmd.ExecuteNonQuery();
+					if (cmd.ExecuteNonQuery()==0)
+					{
+						con1.Close();
+						Confirmation.Text="Record not found or password does not match";
+						return;
+					}
 					SqlCommand cmd1=new SqlCommand();
 					cmd1.CommandText="select CoachID from tournyCoaches where EMail=@EMail and Coach=@Coach";
 					cmd1.Parameters.Add(new SqlParameter("@EMail",Email.Text));
