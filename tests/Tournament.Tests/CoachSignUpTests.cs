@@ -129,11 +129,13 @@ public class CoachSignUpTests
         Assert.Equal("Cid Player", Tourny.Value(page, "PName"));
         var f = site.Form();
         f["City"] = "Sligo";
+        f["Password"] = f["ConfirmPassword"] = "new pw";
         f[Tourny.PlayerFields(page, "PName")[0]] = "Cid Renamed";
         Assert.Contains("Updated", site.Click("Button2", f));
 
         page = site.Get("Tourny/EditCoach.aspx?CoachID=" + id);
         Assert.Equal("Sligo", Tourny.Value(page, "City"));
+        Assert.Equal("new pw", Tourny.Value(page, "Password"));
         Assert.Equal("Cid Renamed", Tourny.Value(page, "PName"));
         Assert.Single(Regex.Matches(site.Get("Tourny/TeamListing.aspx"), $">{Regex.Escape(school)}</a>")); // no second coach
         Tourny.DeleteTeam(site, school);

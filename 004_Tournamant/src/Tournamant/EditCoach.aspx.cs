@@ -51,6 +51,8 @@ namespace Tournamant
 			
 			if(Request.QueryString["CoachID"]!=null)
 				CoachID=Request.QueryString["CoachID"].ToString();
+			else if(ViewState["CoachID"]!=null)
+				CoachID=ViewState["CoachID"].ToString();
 		
 			
 		}
@@ -155,6 +157,7 @@ namespace Tournamant
 					int id = Convert.ToInt32(comn.ExecuteScalar());
 					if (id > 0) 
 					{
+						ViewState["CoachID"]=id.ToString();
 						for(int j=0;j<Players.Items.Count;j++)
 						{
 							sqlParam=new SqlParameter[4];
@@ -282,7 +285,7 @@ namespace Tournamant
 					cid.ParameterName = "@CoachID";
 					comm.Parameters.Add(cid);
 
-					stSql="update TournyCoaches set SchoolName=@SchoolName,Coach=@Coach,Grade=@Grade,AB=@AB,Address=@Address,email=@EMail,City=@City,Zip=@Zip,HomePhone=@HomePhone,CellPhone=@CellPhone,ModificationDate=@ModificationDate,Signature=@Signature where CoachID=@CoachID";
+					stSql="update TournyCoaches set SchoolName=@SchoolName,Coach=@Coach,Grade=@Grade,AB=@AB,Address=@Address,email=@EMail,City=@City,Zip=@Zip,Password=@Password,HomePhone=@HomePhone,CellPhone=@CellPhone,ModificationDate=@ModificationDate,Signature=@Signature where CoachID=@CoachID";
 					comm.CommandText=stSql;
 					comm.CommandType=CommandType.Text;
 			
