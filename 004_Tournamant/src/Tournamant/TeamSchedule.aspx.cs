@@ -107,9 +107,12 @@ namespace Tournamant
 						NewRow[i]=MyReader.GetValue(i);
 					MyTable.Rows.Add(NewRow);
 				}
-				myConnection.Close();
 			}
 			catch(Exception) {}
+			finally
+			{
+				myConnection.Close();
+			}
 				return MyTable;
 		}
 
@@ -153,9 +156,12 @@ namespace Tournamant
 					counter++;
                     MyTable.Rows.Add(NewRow);
 				}
-				myConnection.Close();
 			}
 			catch(Exception) {}
+			finally
+			{
+				myConnection.Close();
+			}
 			return MyTable;
 
 		}
