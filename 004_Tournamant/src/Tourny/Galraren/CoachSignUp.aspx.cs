@@ -301,17 +301,23 @@ namespace Tourny.Galraren
 					prm[13].Value = Signature.Text;
 					myCommand.Parameters.Add(prm[13]);
 			
-					string strQuery = "update TournyCoaches set SchoolName=@SchoolName,Coach=@Coach,Grade=@Grade,AB=@AB,Address=@Address,City=@City,Zip=@Zip,HomePhone=@HomePhone,CellPhone=@CellPhone,ModificationDate=@ModificationDate,Signature=@Signature where Email=@EMail";
+					string strQuery = "update TournyCoaches set SchoolName=@SchoolName,Coach=@Coach,Grade=@Grade,AB=@AB,Address=@Address,City=@City,Zip=@Zip,HomePhone=@HomePhone,CellPhone=@CellPhone,ModificationDate=@ModificationDate,Signature=@Signature where Email=@EMail and Password=@Password";
 					myCommand.CommandText = strQuery;
 					myCommand.CommandType = CommandType.Text;
 					myConnection.Open();
 					myCommand.Connection = myConnection;
-					myCommand.ExecuteNonQuery();
+					if (myCommand.ExecuteNonQuery() == 0)
+					{
+						myConnection.Close();
+						Confirmation.Text = "Record not found or password does not match";
+						return;
+					}
 
 					SqlCommand myCommand1 = new SqlCommand();
-					myCommand1.CommandText = "select CoachID from tournyCoaches where EMail=@EMail and Coach=@Coach";
+					myCommand1.CommandText = "select CoachID from tournyCoaches where EMail=@EMail and Coach=@Coach and Password=@Password";
 					myCommand1.Parameters.Add(new SqlParameter("@EMail", Email.Text));
 					myCommand1.Parameters.Add(new SqlParameter("@Coach", Coach.Text));
+					myCommand1.Parameters.Add(new SqlParameter("@Password", Password.Text));
 					myCommand1.CommandType = CommandType.Text;
 					myCommand1.Connection = myConnection;
 					int coachid = Convert.ToInt32(myCommand1.ExecuteScalar());
