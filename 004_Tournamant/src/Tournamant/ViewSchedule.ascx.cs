@@ -74,9 +74,12 @@ namespace Tournamant{
 					k++;
 					dt.Rows.Add(dtrow);
 				}
-				con.Close();
 			}
 			catch(Exception){}
+			finally
+			{
+				con.Close();
+			}
 			return dt;
 		}
 		/// <summary>
