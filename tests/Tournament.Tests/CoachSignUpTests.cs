@@ -77,8 +77,19 @@ public class CoachSignUpTests
 
         var f = site.Form();
         f[prefix + "Grade"] = "8";
+        f[prefix + "Password"] = f[prefix + "ConfirmPassword"] = "pw"; // the password boxes come back empty
         f[Tourny.PlayerFields(site.LastPage, "PName")[1]] = "Bea Changed";
         Assert.Contains("Record Updated", site.Click(prefix + "Button2", f));
+
+        // Another coach who types this team's e-mail, without its password, changes nothing of it.
+        var other = new Site();
+        other.Get(url);
+        Tourny.SignUp(other, school + " other", prefix);
+        var g = other.Form();
+        g[prefix + "Email"] = Tourny.Value(site.LastPage, "Email");
+        g[prefix + "Password"] = g[prefix + "ConfirmPassword"] = "other";
+        Assert.Contains("Record not found or password does not match", other.Click(prefix + "Button2", g));
+        Tourny.DeleteTeam(site, school + " other");
 
         var row = Tourny.Row(site.Get("Tourny/TeamListing.aspx"), school);
         Assert.Contains("<td>8</td>", row);
@@ -118,11 +129,13 @@ public class CoachSignUpTests
         Assert.Equal("Cid Player", Tourny.Value(page, "PName"));
         var f = site.Form();
         f["City"] = "Sligo";
+        f["Password"] = f["ConfirmPassword"] = "new pw";
         f[Tourny.PlayerFields(page, "PName")[0]] = "Cid Renamed";
         Assert.Contains("Updated", site.Click("Button2", f));
 
         page = site.Get("Tourny/EditCoach.aspx?CoachID=" + id);
         Assert.Equal("Sligo", Tourny.Value(page, "City"));
+        Assert.Equal("new pw", Tourny.Value(page, "Password"));
         Assert.Equal("Cid Renamed", Tourny.Value(page, "PName"));
         Assert.Single(Regex.Matches(site.Get("Tourny/TeamListing.aspx"), $">{Regex.Escape(school)}</a>")); // no second coach
         Tourny.DeleteTeam(site, school);
