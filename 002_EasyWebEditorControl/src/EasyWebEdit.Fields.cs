@@ -217,7 +217,7 @@ namespace EasyWebEditorControl
 		internal bool showColorButtons = true;
 		internal bool showGuidelinesButton = true;
 		/// <summary>
-		/// breakModeParagraph defaults to true while ParagraphOn at 22 starts false. These are
+		/// breakModeParagraph defaults to true while ParagraphOn (declared above) starts false. These are
 		/// separate fields, and nothing shown here keeps them in step.
 		/// </summary>
 		internal bool breakModeParagraph = true;
