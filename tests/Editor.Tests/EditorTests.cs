@@ -2,7 +2,7 @@ using System.Net;
 using System.Text.RegularExpressions;
 using Xunit;
 
-/// <summary>E1, E2: the editor in the teachers' assignment page, and its file manager (FileManager.aspx).</summary>
+/// <summary>The editor in the teachers' assignment page, and its file manager (FileManager.aspx).</summary>
 public class EditorTests
 {
     const string FileManager = "FileManager.aspx?TextBoxID=EWE_imgsrc&value=";

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-''' <summary>G16: the calendar page editors admins/ViewCalender.aspx and SchViewCalender.aspx, on the
+''' <summary>The calendar page editors admins/ViewCalender.aspx and SchViewCalender.aspx, on the
 ''' seeded calendar page 4301.</summary>
 Public Class AdminCalendarTests
     Private Shared Function Days(day As Date) As String

@@ -54,7 +54,7 @@ Friend Module AdminPages
     End Function
 End Module
 
-''' <summary>G14 and G25: admins/MgrContent.aspx, the admin's page editor, and the class assignments
+''' <summary>The admin's page editor admins/MgrContent.aspx, and the class assignments
 ''' it leads to.</summary>
 Public Class AdminContentTests
     <Fact>

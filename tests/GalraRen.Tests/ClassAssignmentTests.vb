@@ -2,7 +2,7 @@ Imports System.Net
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-''' <summary>G28: a teacher's class assignments (Teachers/ClassAssignment.aspx and MgrClassAssignments.aspx).</summary>
+''' <summary>A teacher's class assignments (Teachers/ClassAssignment.aspx and MgrClassAssignments.aspx).</summary>
 Public Class ClassAssignmentTests
     Private Shared Function Teacher() As Site
         Dim site As New Site()

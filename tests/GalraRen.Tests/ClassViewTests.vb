@@ -2,7 +2,7 @@ Imports System.Text
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-''' <summary>G09: what a visitor sees of a class: its assignments and its files, as the teacher
+''' <summary>What a visitor sees of a class: its assignments and its files, as the teacher
 ''' wrote and uploaded them through the teachers' pages.</summary>
 Public Class ClassViewTests
     ''' <summary>A new class page with its teacher, logged in; returns the teacher and the class page ID.</summary>

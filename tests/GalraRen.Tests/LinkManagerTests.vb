@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-''' <summary>G15: the link managers admins/linkmgr.aspx and admins/MgrLinks.aspx list, add, edit,
+''' <summary>The link managers admins/linkmgr.aspx and admins/MgrLinks.aspx list, add, edit,
 ''' order and delete a page's children.</summary>
 Public Class LinkManagerTests
     ''' <summary>The names in the grid's rows, in their order.</summary>

@@ -1,6 +1,6 @@
 Imports Xunit
 
-''' <summary>G05 to G08: the visitors' forms save their row, mail the admin's list and tell their host page.</summary>
+''' <summary>The visitors' forms save their row, mail the admin's list and tell their host page.</summary>
 <Collection("survey entries")>
 Public Class PublicFormsTests
     ''' <summary>Opens the page and clicks its button with the given fields, each named inside the control.</summary>

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-''' <summary>G01, G02, G04, G10: the home pages, the content page main.aspx with its header and menu,
+''' <summary>The home pages, the content page main.aspx with its header and menu,
 ''' the hit counter and the tournament links. The home page tests share the collection of the admin
 ''' tools that change the home pages, so they do not run at the same time.</summary>
 <Collection("home page settings")>
