@@ -19,7 +19,7 @@ install_missing() {
 }
 
 build() {
-  for p in 001_GalraRen/src/GalraRen.vbproj 004_Tournamant/src/Tournamant.csproj \
+  for p in GalraRen/src/GalraRen.vbproj Tournamant/src/Tournamant.csproj \
            stubs/SqlServer/SqlServer.csproj; do
     [ -f "$ROOT/$p" ] || continue
     dotnet build -nologo -v q -c Release "$ROOT/$p" >"$ROOT/.build.log" 2>&1 \
@@ -58,8 +58,8 @@ start_database() { # fresh|keep
     --collation-server=utf8mb4_general_ci --skip-log-bin
   wait_port 3306 MariaDB || return 1
   if [ $new = 1 ]; then
-    load_schema galraren "$ROOT"/001_GalraRen/db/*.sql || return 1
-    load_schema tourny "$ROOT"/004_Tournamant/db/*.sql || return 1
+    load_schema galraren "$ROOT"/GalraRen/db/*.sql || return 1
+    load_schema tourny "$ROOT"/Tournamant/db/*.sql || return 1
   fi
 }
 
@@ -74,7 +74,7 @@ load_schema() { # database files...
 
 start_services() { # fresh|keep
   # The editor's file manager (003) works in Uploads/, which holds only what users upload.
-  mkdir -p "$RUN" "$ROOT/001_GalraRen/src/Uploads"
+  mkdir -p "$RUN" "$ROOT/GalraRen/src/Uploads"
   start_database "$1" || return 1
   if [ -f "$ROOT/stubs/SqlServer/SqlServer.csproj" ]; then
     start_background sqlserver dotnet "$ROOT/stubs/SqlServer/bin/Release/net10.0/SqlServer.dll"
@@ -83,7 +83,7 @@ start_services() { # fresh|keep
   start_background smtp /usr/bin/python3 -u -m aiosmtpd -n -l 127.0.0.1:25
   wait_port 25 "mail sink" || return 1
   start_background fastcgi fastcgi-mono-server4 --socket=tcp:127.0.0.1:9000 \
-    --applications=/:"$ROOT/001_GalraRen/src/",/Tourny:"$ROOT/004_Tournamant/src/"
+    --applications=/:"$ROOT/GalraRen/src/",/Tourny:"$ROOT/Tournamant/src/"
   wait_port 9000 fastcgi-mono-server4 || return 1
   sed "s|@RUN@|$RUN|g" "$ROOT/tools/nginx.conf" >"$RUN/nginx.conf"
   start_background nginx nginx -c "$RUN/nginx.conf" -g 'daemon off;'

@@ -139,6 +139,6 @@ public class EditorTests
         site.Get(FileManager);
         site.Upload(new Dictionary<string, string> { ["NewFolderText"] = "../outside", ["ibNewFolder.x"] = "1", ["ibNewFolder.y"] = "1" });
         Assert.Contains("The folder name must not point outside the upload directory", site.LastPage);
-        Assert.False(Directory.Exists(Path.Combine(AppContext.BaseDirectory, "../../../../../001_GalraRen/src/outside")));
+        Assert.False(Directory.Exists(Path.Combine(AppContext.BaseDirectory, "../../../../../GalraRen/src/outside")));
     }
 }

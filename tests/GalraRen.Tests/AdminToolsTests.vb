@@ -71,7 +71,7 @@ Public Class AdminNewsAndSloganTests
 
     <Fact>
     Public Sub TheNewsPagesTopPictureIsUploadedAndRemoved()
-        Dim file = IO.Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "..", "001_GalraRen", "src", "contents", "images", "10650top.gif")
+        Dim file = IO.Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "..", "GalraRen", "src", "contents", "images", "10650top.gif")
         Dim browser As New Site()
         browser.GetPage("admins/News.aspx")
         Dim page = browser.Upload(Fields("btnTopPicUpdate", "Upload top picture"), Picture("TopPicture", "top.gif"))
@@ -140,7 +140,7 @@ Public Class AdminToolsTests
         Assert.DoesNotContain(folder, page)
         Assert.Equal("0", Site.Sql("SELECT COUNT(*) FROM as_DocumentFiles WHERE dirid = " & dirId).Trim())
         ' The page leaves the files on disk (the admin's are kept under class 0): they go with the test.
-        IO.Directory.Delete(IO.Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "..", "001_GalraRen", "src", "contents", "teachers", "0", dirId), True)
+        IO.Directory.Delete(IO.Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "..", "GalraRen", "src", "contents", "teachers", "0", dirId), True)
     End Sub
 
     <Fact>
@@ -185,7 +185,7 @@ Public Class AdminToolsTests
     <Fact>
     Public Sub TheTeachersArePagedSortedAndTheCheckedOnesDeletedWithTheirPictures()
         Dim mark = Guid.NewGuid().ToString("N").Substring(0, 6)
-        Dim pictures = IO.Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "..", "001_GalraRen", "src", "contents", "teachers")
+        Dim pictures = IO.Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "..", "GalraRen", "src", "contents", "teachers")
         IO.Directory.CreateDirectory(pictures)
         ' Eleven teachers whose last names sort after everyone else's: one more than a page.
         Dim names = Enumerable.Range(10, 11).Select(Function(i) "zz" & mark & i).ToList()

@@ -1,4 +1,4 @@
--- The tournament's tables (database tourny), written from the statements of 004_Tournamant/src.
+-- The tournament's tables (database tourny), written from the statements of Tournamant/src.
 -- The INSERTs without a column list fix the column order. No foreign keys: the code deletes
 -- coaches, players and matches and leaves their stats rows behind.
 
