@@ -73,7 +73,7 @@ load_schema() { # database files...
 }
 
 start_services() { # fresh|keep
-  # The editor's file manager (003) works in Uploads/, which holds only what users upload.
+  # The editor's file manager (EasyWebEditor) works in Uploads/, which holds only what users upload.
   mkdir -p "$RUN" "$ROOT/GalraRen/src/Uploads"
   start_database "$1" || return 1
   if [ -f "$ROOT/stubs/SqlServer/SqlServer.csproj" ]; then
