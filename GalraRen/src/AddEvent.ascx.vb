@@ -116,10 +116,14 @@ Public Class AddEvent
                 .Parameters("@Details").Value = Trim(txtEventMsg.Text)
                 .Parameters("@EventDate").Value = _EventDate
                 If .Connection.State = ConnectionState.Closed Then .Connection.Open()
-                .ExecuteNonQuery()
-                If .Connection.State = ConnectionState.Open Then .Connection.Close()
+                Try
+                    .ExecuteNonQuery()
+                Finally
+                    .Connection.Close()
+                End Try
             End With
             txtEventMsg.Text = ""
+            lblErrorMsg.Visible = False
             ' Reached only after a successful insert. An exception skips both clearing the box and
             ' raising the event.
             RaiseEvent EventAdded()
