@@ -111,6 +111,8 @@ Public Class AddRelatedContact
             ' list.
             txtHeading.Text = ""
             txtInfo.Text = ""
+            lblErrorMsg.Text = ""
+            lblErrorMsg.Visible = False
 
             RaiseEvent ContactAdded()
         End If
