@@ -112,6 +112,7 @@ Public Class AddRelatedLinks
 
             txtLinkAddress.Text = ""
             txtLinkText.Text = ""
+            lblErrorMsg.Visible = False
 
             RaiseEvent LinkAdded()
         End If
