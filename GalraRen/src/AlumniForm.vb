@@ -32,7 +32,7 @@ MustInherit Public Class AlumniForm
     ''' </summary>
     Public Event AlumniError()
     ''' <summary>
-    ''' Raised only after the insert succeeded and the notice was sent or skipped.
+    ''' Raised only after the insert succeeded and the notice was sent, skipped or failed.
     ''' </summary>
     Public Event AlumniAdded()
 #End Region
@@ -131,7 +131,7 @@ MustInherit Public Class AlumniForm
         Dim oCommand As SqlClient.SqlCommand
         Dim oConnection As SqlClient.SqlConnection
         Dim _Error As Exception
-        Dim rgtestemail As New System.Text.RegularExpressions.Regex("^[\w\-\.']+@[a-zA-Z0-9\-]+(\.[a-zA-Z0-9\-]+)*?\.[a-zA-Z]{2,4}$")
+        Dim rgtestemail As New System.Text.RegularExpressions.Regex("^[\w\-\.']+@[a-zA-Z0-9\-]+(\.[a-zA-Z0-9\-]+)*?\.[a-zA-Z]{2,}$")
         Dim strEmail As String
 
         If rgtestemail.IsMatch(txtEmail.Text.Trim) = False Then
@@ -235,11 +235,12 @@ MustInherit Public Class AlumniForm
             End With
         Catch _Error
             RaiseEvent AlumniError()
+            If oConnection.State = ConnectionState.Open Then oConnection.Close()
             Exit Sub
         End Try
 
         ' An empty admin address list skips the notice but still counts as success.
-        If strAdminEmail.Trim.Length > 0 Then
+        If Not strAdminEmail Is Nothing AndAlso strAdminEmail.Trim.Length > 0 Then
             Try
                 Dim objMail As New System.Web.Mail.MailMessage
                 With objMail
@@ -257,11 +258,9 @@ MustInherit Public Class AlumniForm
                 System.Web.Mail.SmtpMail.SmtpServer = System.Configuration.ConfigurationSettings.AppSettings("SMTP_SERVER")
                 System.Web.Mail.SmtpMail.Send(objMail)
             Catch _Error
-                ' On a mail failure the row is already saved, but the method exits before
-                ' AlumniAdded. The host sees neither event, and only the written exception
-                ' text reaches the page.
-                Response.Write(_Error.ToString)
-                Exit Sub
+                ' On a mail failure the row is already saved, so the host is still told of
+                ' the addition, and the exception text goes only to the trace output.
+                System.Diagnostics.Trace.WriteLine(_Error.ToString)
             End Try
         End If
 

@@ -295,7 +295,7 @@ Public MustInherit Class CensusForm
         'NEW CENSUS NOTIFICATION
         '******************************
 
-        If sToEmail.Trim.Length > 0 And txtLName.Text.Trim.Length > 0 Then
+        If Not sToEmail Is Nothing AndAlso sToEmail.Trim.Length > 0 And txtLName.Text.Trim.Length > 0 Then
             ' A mail failure is swallowed. The census still counts as saved, and CensusAdded is
             ' raised below.
             Try

@@ -79,7 +79,10 @@ Public Class PublicFormsTests
         Assert.Contains("<span id=""AlumniForm1_lblEmailError"">Invalid email address was entered</span>", page)
         Assert.Equal("0", Count("as_AlumniForm", "LastName = '" & name & "'"))
 
-        page = Submit("AlumniForm.aspx", "AlumniForm1$", "btnSave", Alumni(name))
+        ' A top-level domain of more than four letters is a valid address.
+        fields = Alumni(name)
+        fields("txtEmail") = "amy@galway.school"
+        page = Submit("AlumniForm.aspx", "AlumniForm1$", "btnSave", fields)
         Assert.Contains("<span id=""lblMessage"">Thank you: your alumni form was saved.</span>", page)
         Assert.Equal("Amy" & vbTab & "1999" & vbTab & "555" & vbTab & "Galway" & vbTab & "Central High" & vbTab & "State College",
                      Site.Sql("SELECT FirstName, YearGraduated, PhoneExt, PermCity, HighSchool, GraduationCollege FROM as_AlumniForm WHERE LastName = '" & name & "'").Trim())
