@@ -21,9 +21,9 @@ Public Class ChangePassword
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        If Session.IsNewSession Then
-            ' Redirect with True ends the response, so a new session never reaches the TeacherID
-            ' assignment below.
+        If Session.IsNewSession OrElse Session("TeacherLoginID") Is Nothing Then
+            ' Redirect with True ends the response, so a new or not logged-in session never reaches
+            ' the TeacherID assignment below.
             Response.Redirect("../admins/Login.aspx", True)
         End If
 

@@ -66,6 +66,9 @@ Public Class LoginTests
         Dim scheduler = LogIn("scheduleadmin", "schedule")
         scheduler.GetPage("Schedulers/RFCalendar.aspx")
         Assert.Equal("/Schedulers/default.aspx", scheduler.LastUrl)
+        ' A session that holds another login has no teacher to change the password of.
+        scheduler.GetPage("Teachers/ChangePassword.aspx")
+        Assert.Equal("/admins/Login.aspx", scheduler.LastUrl)
     End Sub
 End Class
 
