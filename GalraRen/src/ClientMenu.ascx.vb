@@ -50,6 +50,7 @@ Public Class ClientMenu
 
         lit.Text = "<ul id='nav'>"
         i = 0
+        Try
         For Each id As Integer In parentIDs
 
 
@@ -105,8 +106,8 @@ Public Class ClientMenu
                     End If
 
                     pageID = dr("ID")
-                    pageName = dr("PageName")
-                    strURL = dr("URL")
+                    pageName = Server.HtmlEncode(CStr(dr("PageName")))
+                    strURL = Server.HtmlEncode(CStr(dr("URL"))).Replace("'", "&#39;")
                     externalLink = dr("external_link")
 
                     If pageID = 29 Then
@@ -177,6 +178,14 @@ Public Class ClientMenu
             lit.Text &= "</li>"
             i = i + 1
         Next
+        Finally
+            If Not dr Is Nothing AndAlso Not dr.IsClosed Then
+                dr.Close()
+            End If
+            If Conn.State = ConnectionState.Open Then
+                Conn.Close()
+            End If
+        End Try
 
         lit.Text &= "</ul>"
 

@@ -242,7 +242,7 @@ Public Class Calender
                         sHTMLsub1 = "<Table border='0' align='right' width='130'>"
                         sCSSsub1 = "nav3linkoff"
                         While drPages.Read
-                            sHTMLsub1 = sHTMLsub1 & vbNewLine & "<TR><TD><a href='main.aspx?Level=2&" & "ID=" & CStr(CInt(drPages("ID"))) & "' class='" & sCSSsub1 & "'>" & CStr(drPages("PageName")) & "</a></TD></TR>"
+                            sHTMLsub1 = sHTMLsub1 & vbNewLine & "<TR><TD><a href='main.aspx?Level=2&" & "ID=" & CStr(CInt(drPages("ID"))) & "' class='" & sCSSsub1 & "'>" & Server.HtmlEncode(CStr(drPages("PageName"))) & "</a></TD></TR>"
                         End While
                         ' The reader must be closed before another command runs on this
                         ' connection.
@@ -280,7 +280,7 @@ Public Class Calender
                         sHTMLsub1 = "<Table border='0' align='right' width='130'>"
                         sCSSsub1 = "nav3linkoff"
                         While drPages.Read
-                            sHTMLsub1 = sHTMLsub1 & vbNewLine & "<TR><TD><a href='main.aspx?Level=3&" & "ID=" & CStr(CInt(drPages("ID"))) & "' class='" & sCSSsub1 & "'>" & CStr(drPages("PageName")) & "</a></TD></TR>"
+                            sHTMLsub1 = sHTMLsub1 & vbNewLine & "<TR><TD><a href='main.aspx?Level=3&" & "ID=" & CStr(CInt(drPages("ID"))) & "' class='" & sCSSsub1 & "'>" & Server.HtmlEncode(CStr(drPages("PageName"))) & "</a></TD></TR>"
                         End While
                         drPages.Close()
                         sHTMLsub1 = sHTMLsub1 & vbNewLine & "</Table>"
@@ -325,7 +325,7 @@ Public Class Calender
                                 ' The class is reset on every row, so only the requested page gets
                                 ' nav3linkon and the arrow.
                                 If CInt(Request("ID")) = CInt(drPages("ID")) Then sCSSsub1 = "nav3linkon" Else sCSSsub1 = "nav3linkoff"
-                                sHTMLsub1 = sHTMLsub1 & vbNewLine & "<TR><TD><a href='main.aspx?Level=3&" & "ID=" & CStr(CInt(drPages("ID"))) & "' class='" & sCSSsub1 & "'>" & CStr(drPages("PageName")) & "</a>"
+                                sHTMLsub1 = sHTMLsub1 & vbNewLine & "<TR><TD><a href='main.aspx?Level=3&" & "ID=" & CStr(CInt(drPages("ID"))) & "' class='" & sCSSsub1 & "'>" & Server.HtmlEncode(CStr(drPages("PageName"))) & "</a>"
                                 If CInt(Request("ID")) = CInt(drPages("ID")) Then
                                     sHTMLsub1 = sHTMLsub1 & "<span class=nav3linkarrow>&nbsp;&nbsp; &gt</span>"
                                 End If
