@@ -46,36 +46,48 @@ Public Class ClientTopPageNew
 
         ' Without an id parameter nothing here changes, and the markup's defaults are shown.
         If Not Request.Params("id") Is Nothing Then
-            PID = CInt(Request.Params("id").ToString)
+            Try
+                PID = CInt(Request.Params("id").ToString)
+            Catch ex As InvalidCastException
+                Exit Sub
+            Catch ex As OverflowException
+                Exit Sub
+            End Try
 
             ' Walks up the page tree from the requested ID while the parent is above 1. Example:
             ' page 120 with parent 28, whose parent is 1, ends with PID = 28.
             While tmpID > 0
-                With com
-                    .CommandText = "select top 1 ParentID from as_Pages where ID = " & PID
-                    .CommandType = CommandType.Text
-                    If (Conn.State = ConnectionState.Closed) Then
-                        Conn.Open()
+                Try
+                    With com
+                        .CommandText = "select top 1 ParentID from as_Pages where ID = " & PID
+                        .CommandType = CommandType.Text
+                        If (Conn.State = ConnectionState.Closed) Then
+                            Conn.Open()
+                        End If
+                        .Connection = Conn
+                        dr = .ExecuteReader
+                    End With
+
+                    If dr.HasRows Then
+                        While dr.Read
+                            tmpID = dr("ParentID")
+                            Exit While
+                        End While
+                    Else
+                        ' An ID with no row ends the walk, leaving PID at the last ID found.
+                        tmpID = -1
                     End If
-                    .Connection = Conn
-                    dr = .ExecuteReader
-                End With
+                Finally
+                    If Not dr Is Nothing Then
+                        dr.Close()
+                    End If
 
-                If dr.HasRows Then
-                    While dr.Read
-                        tmpID = dr("ParentID")
-                        Exit While
-                    End While
-                Else
-                    ' An ID with no row ends the walk, leaving PID at the last ID found.
-                    tmpID = -1
-                End If
-
-                ' Closed before the next pass because Conn can serve only one open reader at a
-                ' time.
-                If Conn.State = ConnectionState.Open Then
-                    Conn.Close()
-                End If
+                    ' Closed before the next pass because Conn can serve only one open reader at a
+                    ' time.
+                    If Conn.State = ConnectionState.Open Then
+                        Conn.Close()
+                    End If
+                End Try
 
                 'parent IDs > 1 are the child pages in the sub-menus or sections
                 If tmpID > 1 Then
