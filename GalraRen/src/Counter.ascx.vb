@@ -57,6 +57,7 @@ Public MustInherit Class Counter
     Public Sub ReloadCounter()
         Dim cnString As String = System.Configuration.ConfigurationSettings.AppSettings("sConnection")
         Dim cnCounter As New System.Data.SqlClient.SqlConnection(cnString)
+        Try
         If cnCounter.State = ConnectionState.Closed Then cnCounter.Open()
         Dim cmdCounter As New System.Data.SqlClient.SqlCommand
         With cmdCounter
@@ -69,8 +70,10 @@ Public MustInherit Class Counter
             lblCounter.Text = "Hit Counts for this page: " & lblCounter.Text.PadLeft(8, "0"c)
             .Dispose()
         End With
+        Finally
         If cnCounter.State = ConnectionState.Open Then cnCounter.Close()
         cnCounter.Dispose()
+        End Try
     End Sub
 
     Private Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Unload
