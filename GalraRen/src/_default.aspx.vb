@@ -38,9 +38,10 @@ Public Class _default
             If Conn.State = ConnectionState.Closed Then Conn.Open()
             dr = cmd.ExecuteReader
             ' Only the first row with ParentID = -1 is used.
-            dr.Read()
-            PageTitle = dr("PageName")
-            Slogan = dr("BodyHeading")
+            If dr.Read() Then
+                PageTitle = Convert.ToString(dr("PageName"))
+                Slogan = Convert.ToString(dr("BodyHeading"))
+            End If
             dr.Close()
             If Conn.State = ConnectionState.Open Then Conn.Close()
             ' PageTitle and Slogan must be set before this bind so the binding expressions pick
@@ -99,7 +100,7 @@ Public Class _default
                             tr.Controls.Add(td)
 
                             td = New HtmlControls.HtmlTableCell
-                            td.InnerHtml = "<a href='#'>" & NewsTitle & "</a>"
+                            td.InnerHtml = "<a href='#'>" & Server.HtmlEncode(NewsTitle) & "</a>"
                             td.Attributes.Add("valign", "top")
                             td.Attributes.Add("style", "padding: 0px 2px 6px 2px;text-align:left;font-size: 12px; color: #000000;")
                             ' The numeric ID forms the link, so ID 57 opens
@@ -126,9 +127,9 @@ Public Class _default
             End If
         Catch ex As Exception
             If Conn.State = ConnectionState.Open Then Conn.Close()
-            ' The error text is written ahead of the page markup, and the rest of the page still
+            ' The error is recorded in the page trace, and the rest of the page still
             ' renders.
-            Response.Write(ex.Message)
+            Trace.Warn("LoadTopNews", "News could not be loaded.", ex)
         End Try
     End Sub
 
