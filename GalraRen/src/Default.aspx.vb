@@ -7,7 +7,7 @@ Public Class DefaultPage
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
 
-        If Not Request("action") Is Nothing Then
+        If Not Request.QueryString("action") Is Nothing Then
             ' Option Compare Text makes this match in any case.
             If Request.QueryString("action").ToLower = "logout" Then
                 ' The session and the forms ticket are both dropped. The redirect carries no
