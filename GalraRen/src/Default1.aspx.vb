@@ -40,9 +40,10 @@ Public Class _default4
             If PageConn.State = ConnectionState.Closed Then PageConn.Open()
             dr = cmd.ExecuteReader
             ' Only the first row with ParentID = -1 supplies the title and slogan.
-            dr.Read()
-            PageTitle = dr("PageName")
-            Slogan = dr("BodyHeading")
+            If dr.Read() Then
+                PageTitle = Convert.ToString(dr("PageName"))
+                Slogan = Convert.ToString(dr("BodyHeading"))
+            End If
             dr.Close()
             If PageConn.State = ConnectionState.Open Then PageConn.Close()
             ' PageTitle and Slogan are set before this call so the binding expressions see them.
@@ -83,8 +84,8 @@ Public Class _default4
                     'long as there are records
                     While Declare_Readc.Read
 
-                        ' TopPicture must not be NULL here, because CStr does not accept DBNull.
-                        NewsImagePath = CStr(Declare_Readc("TopPicture"))
+                        ' Convert.ToString turns a NULL TopPicture into "", which hides the cell below.
+                        NewsImagePath = Convert.ToString(Declare_Readc("TopPicture"))
 
                         NewsImageTD.Visible = True
 
@@ -125,7 +126,7 @@ Public Class _default4
                     'long as there are records
                     While Declare_Readc.Read
 
-                        SchoolImagePath = CStr(Declare_Readc("TopPicture"))
+                        SchoolImagePath = Convert.ToString(Declare_Readc("TopPicture"))
 
                         SchoolTR.Visible = True
                         'Only take the FIRST Value as
@@ -241,7 +242,7 @@ Public Class _default4
                             tr.Controls.Add(td)
 
                             td = New HtmlControls.HtmlTableCell
-                            td.InnerHtml = "<a href='#'>" & NewsTitle & "</a>"
+                            td.InnerHtml = "<a href='#'>" & Server.HtmlEncode(NewsTitle) & "</a>"
                             td.Attributes.Add("valign", "top")
                             td.Attributes.Add("style", "padding: 0px 2px 5px 2px;text-align:left;font-size: 12px;")
                             ' Convert.ToInt32 keeps the query string numeric, so ID 57 opens
@@ -271,8 +272,8 @@ Public Class _default4
             End If
         Catch ex As Exception
             If Conn.State = ConnectionState.Open Then Conn.Close()
-            ' Response.Write during Load puts the message ahead of the page markup.
-            Response.Write(ex.Message)
+            ' The error is recorded in the page trace, and the rest of the page still renders.
+            Trace.Warn("LoadTopNews", "News could not be loaded.", ex)
         End Try
     End Sub
 
@@ -348,7 +349,7 @@ Public Class _default4
                                     td = New HtmlControls.HtmlTableCell
                                     ' Internal links open in the same window at Level=2 with this
                                     ' page's ID.
-                                    td.InnerHtml = "<a style='COLOR: #555737; FONT-SIZE: 12px' href='http://www.parish.example/main.aspx?Level=2&ID=" & PageIDNo & "' target='_self'>" & PageName & "</a>"
+                                    td.InnerHtml = "<a style='COLOR: #555737; FONT-SIZE: 12px' href='http://www.parish.example/main.aspx?Level=2&ID=" & PageIDNo & "' target='_self'>" & Server.HtmlEncode(PageName) & "</a>"
                                     td.Attributes.Add("valign", "bottom")
                                     td.Attributes.Add("class", "defaultClass")
                                     If LastPage = "0" Then
@@ -372,7 +373,7 @@ Public Class _default4
                                     tr.Controls.Add(td)
 
                                     td = New HtmlControls.HtmlTableCell
-                                    td.InnerHtml = "<a style='COLOR: #555737; FONT-SIZE: 12px' href='#'>" & PageName & "</a>"
+                                    td.InnerHtml = "<a style='COLOR: #555737; FONT-SIZE: 12px' href='#'>" & Server.HtmlEncode(PageName) & "</a>"
                                     td.Attributes.Add("valign", "bottom")
                                     td.Attributes.Add("class", "defaultClass")
                                     If LastPage = "0" Then
@@ -380,7 +381,7 @@ Public Class _default4
                                     Else
                                         td.Attributes.Add("style", "padding-top: 3px;padding-bottom: 3px;")
                                     End If
-                                    td.Attributes.Add("onclick", "javascript:window.open('http://" & PageURL & "')")
+                                    td.Attributes.Add("onclick", "javascript:window.open('http://" & PageURL.Replace("\", "\\").Replace("'", "\'") & "')")
                                     tr.Controls.Add(td)
 
                                     QuickLinksTable.Rows.Add(tr)
@@ -397,7 +398,7 @@ Public Class _default4
             End If
         Catch ex As Exception
             If Conn.State = ConnectionState.Open Then Conn.Close()
-            Response.Write(ex.Message)
+            Trace.Warn("LoadQuickLinks", "Quick links could not be loaded.", ex)
         End Try
     End Sub
 
