@@ -21,7 +21,7 @@ Public Class Encryption64
             Dim encoding As System.Text.Encoding = System.Text.Encoding.UTF8
             Return encoding.GetString(ms.ToArray)
         Catch e As System.Exception
-            Return e.Message
+            Throw
         End Try
     End Function
 
@@ -39,7 +39,7 @@ Public Class Encryption64
             cs.FlushFinalBlock()
             Return Convert.ToBase64String(ms.ToArray)
         Catch e As System.Exception
-            Return e.Message
+            Throw
         End Try
     End Function
 
