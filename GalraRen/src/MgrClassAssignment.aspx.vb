@@ -172,6 +172,11 @@ Partial Public Class MgrClassAssignment
             If Not (aFile.FileName = "") AndAlso aFile.ContentLength > 0 Then
                 sNewFileName = Path.GetFileNameWithoutExtension(aFile.FileName)
                 sExtension = Path.GetExtension(aFile.FileName)
+                If IsBlockedExtension(sExtension) Then
+                    Me.lblError.Text = "<p>Error Occured, This file type is not allowed!</p>"
+                    Me.lblError.Visible = True
+                    Return
+                End If
                 sNewFileName = sNewFileName & "_" & newAsignID.ToString & sExtension
                 Try
                     aFile.SaveAs(Server.MapPath("..") & "\contents\Assignments\" & sNewFileName)
@@ -217,6 +222,11 @@ Partial Public Class MgrClassAssignment
             Dim sqlCmd1 As New SqlCommand
             If Not (aFile.FileName = "") AndAlso aFile.ContentLength > 0 Then
                 'User uploaded a "new" attachemnet
+                If IsBlockedExtension(Path.GetExtension(aFile.FileName)) Then
+                    Me.lblError.Text = "<p>Error Occured, This file type is not allowed!</p>"
+                    Me.lblError.Visible = True
+                    Return
+                End If
 
                 With sqlCmd1
                     .CommandText = "Select Attachment from as_ClassAssignments where AsignID=@AsignID AND ClassPageID=@ClassPageID"
@@ -231,17 +241,10 @@ Partial Public Class MgrClassAssignment
                     Dim objOldAttachment = .ExecuteScalar
                     If Not (IsDBNull(objOldAttachment)) AndAlso objOldAttachment.ToString.Trim.Length > 0 Then
                         sOldAttachment = objOldAttachment.ToString
-                        If (sOldAttachment.Trim.Length > 0) Then
-                            'Need to delete old attachment
-                            Try
-                                File.Delete(Server.MapPath("..") & "\contents\Assignments\" & sOldAttachment)
-                            Catch ex As Exception
-
-                            End Try
-                        End If
                     End If
                 End With
 
+                Dim sPrevAttachment As String = sOldAttachment
                 sOldAttachment = Path.GetFileNameWithoutExtension(aFile.FileName)
                 sQuote = Path.GetExtension(aFile.FileName)
                 sOldAttachment = sOldAttachment & "_" & Me.lblAsignID.Text & sQuote
@@ -249,7 +252,19 @@ Partial Public Class MgrClassAssignment
                     aFile.SaveAs(Server.MapPath("..") & "\contents\Assignments\" & sOldAttachment)
 
                 Catch ex As Exception
+                    Me.lblError.Text = "<p>Error Occured, Unable to upload image!</p>"
+                    Me.lblError.Visible = True
+                    Return
                 End Try
+
+                If (sPrevAttachment.Trim.Length > 0) AndAlso String.Compare(sPrevAttachment, sOldAttachment, True) <> 0 Then
+                    'Need to delete old attachment
+                    Try
+                        File.Delete(Server.MapPath("..") & "\contents\Assignments\" & sPrevAttachment)
+                    Catch ex As Exception
+
+                    End Try
+                End If
 
             Else
                 'User did Not upload a new attachment
@@ -359,6 +374,13 @@ Partial Public Class MgrClassAssignment
     Private Sub lnkAttachment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lnkAttachment.Click
         Response.Redirect("../contents/Assignments/" & lnkAttachment.CommandArgument, True)
     End Sub
+
+    Private Function IsBlockedExtension(ByVal sExtension As String) As Boolean
+        Dim sExt As String = sExtension.Trim.TrimEnd("."c, " "c).ToLowerInvariant
+        If sExt.IndexOf(":"c) >= 0 Then Return True
+        Dim aBlocked() As String = {".aspx", ".asp", ".asa", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".idc", ".htr", ".shtml", ".shtm", ".stm", ".svc", ".soap", ".rem", ".xamlx", ".xoml", ".rules", ".cshtml", ".vbhtml", ".php"}
+        Return Array.IndexOf(aBlocked, sExt) >= 0
+    End Function
 
     Private Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Unload
         If Me.SqlConn.State = ConnectionState.Open Then
