@@ -82,7 +82,7 @@ Public Class ClassAssignments
                 .Connection = SqlConn
                 If SqlConn.State = ConnectionState.Closed Then SqlConn.Open()
                 Dim myType As Object = .ExecuteScalar
-                If Not IsDBNull(myType) Then
+                If Not myType Is Nothing AndAlso Not IsDBNull(myType) Then
                     PType = myType.ToString.Trim
                 End If
             End With
@@ -121,9 +121,9 @@ Public Class ClassAssignments
         End If
 
         If e.Item.ItemType = ListItemType.Pager Then
-            ' Hides the pager when the whole list fits on one page. With PageSize 10, 7 rows hide
-            ' it, but 10 rows still show it.
-            If Not DsClassAssignments1 Is Nothing AndAlso DsClassAssignments1.Tables("GetClassAssignment").Rows.Count < DG_Assignments.PageSize Then
+            ' Hides the pager when the whole list fits on one page. With PageSize 10, 10 rows hide
+            ' it, but 11 rows still show it.
+            If Not DsClassAssignments1 Is Nothing AndAlso DsClassAssignments1.Tables("GetClassAssignment").Rows.Count <= DG_Assignments.PageSize Then
                 e.Item.Visible = False
             End If
         End If
@@ -234,7 +234,10 @@ Public Class ClassAssignments
     End Sub
 
     Private Sub lnkBack2eClass_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lnkBack2eClass.Click
-        ' Relies on ClassPageID still being in session.
+        ' Returns to the class page held in session, or to default.aspx once the session has expired.
+        If Session("ClassPageID") Is Nothing Then
+            Response.Redirect("default.aspx", True)
+        End If
         Response.Redirect("MgrContent.aspx?Level=2&ID=" & Session("ClassPageID").ToString)
 
     End Sub
