@@ -116,8 +116,8 @@ Public Class MgrClassAssignments
 
         If e.Item.ItemType = ListItemType.Pager Then
 
-            If IsNothing(Me.DsClassAssignments1) AndAlso _
-               (Me.DsClassAssignments1.Tables("GetClassAssignment").Rows.Count < DG_Assignments.PageSize) Then
+            If Not IsNothing(Me.DsClassAssignments1) AndAlso _
+               (Me.DsClassAssignments1.Tables("GetClassAssignment").Rows.Count <= DG_Assignments.PageSize) Then
                 e.Item.Visible = False
             End If
         End If
