@@ -105,14 +105,14 @@ Public Class MgrLinks
   End Sub
 
   ''' <summary>
-  ''' Hides the pager when the rows fit on one page. With PageSize 10, nine rows hide it, while
-  ''' exactly ten still show it.
+  ''' Hides the pager when the rows fit on one page. With PageSize 10, ten rows hide it, while
+  ''' eleven still show it.
   ''' </summary>
   Private Sub DG_Links_ItemCreated(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles DG_Links.ItemCreated
     If e.Item.ItemType = ListItemType.Pager Then
       ' The table is filled only by this page's handlers, so it is still empty when grid items are
       ' rebuilt from view state before any Fill. The pager is hidden then.
-      If Me.DsViewChildPages1.Tables(0).Rows().Count < DG_Links.PageSize Then
+      If Me.DsViewChildPages1.Tables(0).Rows().Count <= DG_Links.PageSize Then
         e.Item.Visible = False
       End If
     End If
@@ -243,6 +243,8 @@ Public Class MgrLinks
               End If
             Catch ex As Exception
               Dim exMsg As String = ""
+              pnlError.Visible = True
+              lblError.Text = "Some of the pages could not be deleted."
             End Try
           End With
         End If
@@ -358,8 +360,8 @@ Public Class MgrLinks
     ' Throws InvalidCastException if the stored page ID is not a number.
     Dim tempParentID As Integer = CType(Me.ViewState("PageID").ToString.Trim, Integer)
 
-    ' An empty address adds nothing, and the grid is not rebound.
-    If strNewURL = "" Or strNewURL = "Enter URL Here..." Then
+    ' An empty address adds nothing unless the link is Internal, and the grid is not rebound.
+    If (strNewURL = "" And drpnewtype <> "Internal") Or strNewURL = "enter url here..." Then
 
     Else
 
@@ -436,7 +438,8 @@ Public Class MgrLinks
           If Me.SqlConn.State = ConnectionState.Closed Then Me.SqlConn.Open()
           .ExecuteNonQuery()
         Catch ex As Exception
-
+          pnlError.Visible = True
+          lblError.Text = "The link could not be added."
         End Try
       End With
 
@@ -470,9 +473,10 @@ Public Class MgrLinks
 
           ' create the first page -- The Good One here:
           .CommandText = "Insert into as_Pages (PageName,Body,BodyHeading,TopPicture," & _
-          "RightPicture,RightPicDesc,ParentID,PageType,CanDelete,URL,samewindow,external_link)  values(@PageName,@Body," & _
-          "@BodyHeading,@TopPicture,@RightPicture,@RightPicDesc,@ParentID,@PageType,@CanDelete,@url,@samewindow,@external_link)"
+          "RightPicture,RightPicDesc,ParentID,PageType,CanDelete,URL,samewindow,external_link)  values(@PageName2,@Body2," & _
+          "@BodyHeading2,@TopPicture2,@RightPicture2,@RightPicDesc2,@ParentID2,@PageType2,@CanDelete2,@url,@samewindow,@external_link)"
 
+          .Parameters.Clear()
           .Parameters.Add("@PageName2", SqlDbType.VarChar, 2048)
           .Parameters("@PageName2").Value = "Overview"
 

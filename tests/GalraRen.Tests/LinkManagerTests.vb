@@ -80,10 +80,10 @@ Public Class LinkManagerTests
         For i = 0 To 10
             Add(admin, tag & i.ToString("00"), "www.link" & i & ".example", "External")
         Next
-        ' Without an address nothing is added.
+        ' An internal link needs no address.
         Add(admin, tag & "none", "", "Internal")
         Dim page = admin.GetPage("admins/MgrLinks.aspx?ID=" & parent)
-        Dim all = Enumerable.Range(0, 11).Select(Function(i) tag & i.ToString("00")).ToList()
+        Dim all = Enumerable.Range(0, 11).Select(Function(i) tag & i.ToString("00")).Append(tag & "none").ToList()
         Assert.Equal(all.Take(10), Names(page))
         page = PostBack(admin, Target(page, "&gt;"))
         Assert.Equal(all.Skip(10), Names(page))
@@ -101,6 +101,6 @@ Public Class LinkManagerTests
         page = PostBack(admin, Target(page, "Delete", ">" & tag & "09<"))
         page = admin.Click("delselected", Fields(Check(page, tag & "08"), "on", Check(page, tag & "07"), "on"))
         Dim left = Names(admin.GetPage("admins/MgrLinks.aspx?ID=" & parent))
-        Assert.Equal({tag & "00", tag & "01", tag & "02", tag & "03", tag & "04", tag & "05", tag & "06", tag & "ten"}, left)
+        Assert.Equal({tag & "00", tag & "01", tag & "02", tag & "03", tag & "04", tag & "05", tag & "06", tag & "ten", tag & "none"}, left)
     End Sub
 End Class
