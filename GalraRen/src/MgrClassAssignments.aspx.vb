@@ -219,6 +219,9 @@ Public Class ClassAssignments
             daClassAssignments.SelectCommand.Parameters("@ClassID").Value = CInt(Session("ClassPageID"))
             daClassAssignments.SelectCommand.Parameters("@AID").Value = 0
             daClassAssignments.Fill(DsClassAssignments1)
+            If DG_Assignments.CurrentPageIndex > 0 AndAlso DG_Assignments.CurrentPageIndex * DG_Assignments.PageSize >= DsClassAssignments1.Tables("GetClassAssignment").Rows.Count Then
+                DG_Assignments.CurrentPageIndex = Math.Max(0, (DsClassAssignments1.Tables("GetClassAssignment").Rows.Count - 1) \ DG_Assignments.PageSize)
+            End If
             DG_Assignments.DataSource = New DataView(DsClassAssignments1.Tables("GetClassAssignment"), "", CStr(Me.ViewState("SortBy")) & CStr(Me.ViewState("Direction")), DataViewRowState.CurrentRows)
             DG_Assignments.DataBind()
         Else

@@ -219,6 +219,9 @@ Public Class MgrClassAssignments
             daClassAssignments.SelectCommand.Parameters("@ClassID").Value = Session("ClassPageID").ToString
             daClassAssignments.SelectCommand.Parameters("@AID").Value = 0
             daClassAssignments.Fill(Me.DsClassAssignments1)
+            If DG_Assignments.CurrentPageIndex > 0 AndAlso DG_Assignments.CurrentPageIndex * DG_Assignments.PageSize >= Me.DsClassAssignments1.Tables("GetClassAssignment").Rows.Count Then
+                DG_Assignments.CurrentPageIndex = Math.Max(0, (Me.DsClassAssignments1.Tables("GetClassAssignment").Rows.Count - 1) \ DG_Assignments.PageSize)
+            End If
 
             DG_Assignments.DataSource = New DataView(Me.DsClassAssignments1.Tables("GetClassAssignment"), "", CStr(Me.ViewState("SortBy")) & CStr(Me.ViewState("Direction")), DataViewRowState.CurrentRows)
             DG_Assignments.DataBind()

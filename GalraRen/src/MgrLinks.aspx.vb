@@ -253,6 +253,9 @@ Public Class MgrLinks
 
     Me.DA_ChildLinks.SelectCommand.Parameters("@PageID").Value = Me.ViewState("PageID").ToString
     Me.DA_ChildLinks.Fill(Me.DsViewChildPages1)
+    If DG_Links.CurrentPageIndex > 0 AndAlso DG_Links.CurrentPageIndex * DG_Links.PageSize >= Me.DsViewChildPages1.Tables(0).Rows.Count Then
+      DG_Links.CurrentPageIndex = Math.Max(0, (Me.DsViewChildPages1.Tables(0).Rows.Count - 1) \ DG_Links.PageSize)
+    End If
 
     DG_Links.DataSource = New DataView(Me.DsViewChildPages1.Tables(0), "", CType(Me.ViewState("SortBy"), String) & CType(Me.ViewState("Direction"), String), DataViewRowState.CurrentRows)
     DG_Links.DataBind()
@@ -572,6 +575,9 @@ Public Class MgrLinks
     DG_Links.EditItemIndex = -1
     Me.DA_ChildLinks.SelectCommand.Parameters("@PageID").Value = Me.ViewState("PageID").ToString
     Me.DA_ChildLinks.Fill(Me.DsViewChildPages1)
+    If DG_Links.CurrentPageIndex > 0 AndAlso DG_Links.CurrentPageIndex * DG_Links.PageSize >= Me.DsViewChildPages1.Tables(0).Rows.Count Then
+      DG_Links.CurrentPageIndex = Math.Max(0, (Me.DsViewChildPages1.Tables(0).Rows.Count - 1) \ DG_Links.PageSize)
+    End If
 
     DG_Links.DataSource = New DataView(Me.DsViewChildPages1.Tables(0), "", CType(Me.ViewState("SortBy"), String) & CType(Me.ViewState("Direction"), String), DataViewRowState.CurrentRows)
     DG_Links.DataBind()

@@ -185,9 +185,9 @@ Public Class MgrTeachers
         End If
 
         If (e.Item.ItemType = ListItemType.Pager) Then
-            ' The pager is hidden only when all rows fit on one page. With PageSize 10, 8 rows
-            ' hide it but 10 rows still show it.
-            If (DsTeachers1.Tables(0).Rows.Count < DG_Teachers.PageSize) Then
+            ' The pager is hidden only when all rows fit on one page. With PageSize 10, 10 rows
+            ' hide it but 11 rows still show it.
+            If (DsTeachers1.Tables(0).Rows.Count <= DG_Teachers.PageSize) Then
                 e.Item.Visible = False
             End If
         End If
@@ -248,6 +248,9 @@ Public Class MgrTeachers
 
             daTeachers.SelectCommand.Parameters("@ID").Value = ""
             daTeachers.Fill(DsTeachers1)
+            If DG_Teachers.CurrentPageIndex > 0 AndAlso DG_Teachers.CurrentPageIndex * DG_Teachers.PageSize >= DsTeachers1.Tables(0).Rows.Count Then
+                DG_Teachers.CurrentPageIndex = Math.Max(0, (DsTeachers1.Tables(0).Rows.Count - 1) \ DG_Teachers.PageSize)
+            End If
             DG_Teachers.DataSource = New DataView(DsTeachers1.Tables(0), "", ViewState("SortBy") & ViewState("Direction"), DataViewRowState.CurrentRows)
             DG_Teachers.DataBind()
 

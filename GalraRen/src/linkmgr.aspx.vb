@@ -299,10 +299,10 @@ Public Class MgrLinks1
 
         If (e.Item.ItemType = ListItemType.Pager) Then
 
-            ' The pager is hidden only when fewer rows than PageSize are loaded. With PageSize 10,
-            ' 9 rows hide it and 10 rows keep it. The count is of DsViewChildPagesS1 as it stands
+            ' The pager is hidden only when the loaded rows fit on one page. With PageSize 10,
+            ' 10 rows hide it and 11 rows keep it. The count is of DsViewChildPagesS1 as it stands
             ' when the item is created.
-            If Me.DsViewChildPagesS1.Tables(0).Rows.Count < Me.DG_Links.PageSize Then
+            If Me.DsViewChildPagesS1.Tables(0).Rows.Count <= Me.DG_Links.PageSize Then
 
                 e.Item.Visible = False
 
@@ -457,6 +457,9 @@ Public Class MgrLinks1
         Next
         Me.DA_ChildLinks.SelectCommand.Parameters("@PageID").Value = Me.ViewState("PageID").ToString
         Me.DA_ChildLinks.Fill(Me.DsViewChildPagesS1)
+        If Me.DG_Links.CurrentPageIndex > 0 AndAlso Me.DG_Links.CurrentPageIndex * Me.DG_Links.PageSize >= Me.DsViewChildPagesS1.Tables(0).Rows.Count Then
+            Me.DG_Links.CurrentPageIndex = Math.Max(0, (Me.DsViewChildPagesS1.Tables(0).Rows.Count - 1) \ Me.DG_Links.PageSize)
+        End If
 
         '--- Set the Datasource of the DataView to DataSet, as it's not Automatically set (that I know of)
         Me.DG_Links.DataSource = New DataView(Me.DsViewChildPagesS1.Tables(0), "", Me.ViewState("SortBy") & _
@@ -738,6 +741,9 @@ Public Class MgrLinks1
         Me.DG_Links.EditItemIndex = -1
         Me.DA_ChildLinks.SelectCommand.Parameters("@PageID").Value = Me.ViewState("PageID").ToString
         Me.DA_ChildLinks.Fill(Me.DsViewChildPagesS1)
+        If Me.DG_Links.CurrentPageIndex > 0 AndAlso Me.DG_Links.CurrentPageIndex * Me.DG_Links.PageSize >= Me.DsViewChildPagesS1.Tables(0).Rows.Count Then
+            Me.DG_Links.CurrentPageIndex = Math.Max(0, (Me.DsViewChildPagesS1.Tables(0).Rows.Count - 1) \ Me.DG_Links.PageSize)
+        End If
         Me.DG_Links.DataSource = New DataView(Me.DsViewChildPagesS1.Tables(0), "", Me.ViewState("SortBy") & _
                             Me.ViewState("Direction"), DataViewRowState.CurrentRows)
         Me.DG_Links.DataBind()
