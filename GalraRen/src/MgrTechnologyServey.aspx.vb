@@ -130,8 +130,9 @@ Public Class MgrTechnologyServey
                     MyString = CType(MyValue, String)
                     ' Carriage returns and line feeds become two-character backslash escapes, so
                     ' each record stays on one CSV line.
-                    MyString = Replace(MyString, Chr(13), Chr(92) & Chr(110))
-                    MyString = Replace(MyString, Chr(10), Chr(92) & Chr(114))
+                    MyString = Replace(MyString, Chr(13), Chr(92) & Chr(114))
+                    MyString = Replace(MyString, Chr(10), Chr(92) & Chr(110))
+                    MyString = Replace(MyString, Chr(34), Chr(34) & Chr(34))
 
                     ' Every non-null value is wrapped in double quotes, so commas inside answers
                     ' stay in one field.
@@ -190,7 +191,7 @@ Public Class MgrTechnologyServey
                     txtQuestion2.Text += "Uncomfortable(0)(0%)<br />"
                     txtQuestion2.Text += "Undecided (0)(0%)"
 
-                    txtQuestion3.Text = "Separate(0)0%)<br />"
+                    txtQuestion3.Text = "Separate(0)(0%)<br />"
                     txtQuestion3.Text += "Integrated(0)(0%)<br />"
                     txtQuestion3.Text += "Do not teach basic skills (0)(0%)<br />"
                     txtQuestion3.Text += "Undecided (0)(0%)"
