@@ -132,8 +132,8 @@ Public Class Calender
         Me.daGetPage.Fill(Me.DsGetPageInfo1)
 
         With daGetPageforBinding
-            .SelectCommand.Parameters("@PageID").Value = CInt(Request("ID"))
-            .SelectCommand.Parameters("@Level").Value = CInt(Request("Level"))
+            .SelectCommand.Parameters("@PageID").Value = lPageID
+            .SelectCommand.Parameters("@Level").Value = lLevel
             ' Fill adds rows to tables already in the data set, so clearing first keeps Rows(0)
             ' tied to this query.
             DsGetPageforBinding1.Clear()
