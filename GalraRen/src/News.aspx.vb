@@ -99,6 +99,7 @@ Public Class News
                 .Connection = Conn
                 reader = .ExecuteReader()
             End With
+            Try
             If (reader.HasRows) Then
                 While reader.Read
                     TopImagePath = CStr(reader("TopPicture"))
@@ -106,6 +107,12 @@ Public Class News
                 End While
             End If
             Page.DataBind()
+            Finally
+                reader.Close()
+                If Conn.State = ConnectionState.Open Then
+                    Conn.Close()
+                End If
+            End Try
         End If
     End Sub
 #Region "Functions and events"
@@ -185,7 +192,7 @@ Public Class News
 
                     'Title and Summary
                     Cell = New HtmlTableCell
-                    Cell.InnerHtml = "<b>" & reader("Title") & "</b> <br />" & reader("Summary")
+                    Cell.InnerHtml = "<b>" & Server.HtmlEncode(reader("Title").ToString()) & "</b> <br />" & Server.HtmlEncode(reader("Summary").ToString())
                     Cell.Width = 430
                     Cell.Attributes.Add("class", "dataRowClass")
                     Row.Controls.Add(Cell)
@@ -339,6 +346,7 @@ Public Class News
                 If Conn.State = ConnectionState.Open Then
                     Conn.Close()
                 End If
+                System.IO.File.Delete(Server.MapPath("..") & filePath)
                 Response.Redirect(Request.Url.ToString())
             End If
         End With

@@ -83,6 +83,7 @@ Public Class AdminNewsAndSloganTests
         page = browser.Click("RemoveTPic")
         Assert.DoesNotContain("id=""imgTop""", page)
         Assert.Equal("", Site.Sql("SELECT TopPicture FROM as_Pages WHERE ID = 10650").Trim())
+        Assert.False(IO.File.Exists(file))
     End Sub
 
     <Fact>
