@@ -79,9 +79,9 @@ Public MustInherit Class PicnicForm
             Me.lblNumberAttending.Visible = False
         End If
 
-        ' Shares lblNumberAttending with the adult count, so a zero child count shows the same
+        ' Shares lblNumberAttending with the adult count, so a negative child count shows the same
         ' message.
-        If (Me.txtNoAttendingChild.Text.Trim.Length <= 0) OrElse (CInt(Val(Me.txtNoAttendingChild.Text)) <= 0) Then
+        If (Me.txtNoAttendingChild.Text.Trim.Length <= 0) OrElse (CInt(Val(Me.txtNoAttendingChild.Text)) < 0) Then
             Me.lblNumberAttending.Visible = True
             RaiseEvent PicnicError()
             Exit Sub
@@ -160,9 +160,9 @@ Public MustInherit Class PicnicForm
                 .Parameters.Add("@LastName", SqlDbType.NVarChar, 255)
                 .Parameters("@LastName").Value = Me.txtLName.Text
                 .Parameters.Add("@AttendingsAdult", SqlDbType.Int, 4)
-                .Parameters("@AttendingsAdult").Value = CInt(Me.txtNoAttendingAdult.Text)
+                .Parameters("@AttendingsAdult").Value = CInt(Val(Me.txtNoAttendingAdult.Text))
                 .Parameters.Add("@AttendingsChildren", SqlDbType.Int, 4)
-                .Parameters("@AttendingsChildren").Value = CInt(Me.txtNoAttendingChild.Text)
+                .Parameters("@AttendingsChildren").Value = CInt(Val(Me.txtNoAttendingChild.Text))
                 .Parameters.Add("@PhoneExt", SqlDbType.NVarChar, 3)
                 .Parameters("@PhoneExt").Value = Me.txtPhone_Code.Text
                 .Parameters.Add("@PhoneNo", SqlDbType.NVarChar, 25)
@@ -215,11 +215,12 @@ Public MustInherit Class PicnicForm
         Catch ex As Exception
             ' If the insert succeeded and only the lookup failed, the row stays saved, but the
             ' host still gets PicnicError and no mail is sent.
+            myConnection.Close()
             RaiseEvent PicnicError()
             Exit Sub
         End Try
 
-        If Email.Trim.Length > 0 Then
+        If Not Email Is Nothing AndAlso Email.Trim.Length > 0 Then
             Try
                 Dim myMail As New MailMessage()
                 With myMail

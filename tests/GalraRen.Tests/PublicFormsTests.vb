@@ -105,13 +105,15 @@ Public Class PublicFormsTests
         Next
         Assert.Equal("0", Count("as_PicnicForm", "LastName = '" & name & "'"))
 
-        ' Neither alumnus nor former staff: the year and the position may stay empty.
+        ' Neither alumnus nor former staff: the year and the position may stay empty. A family
+        ' of adults books no children.
         Dim plain = Picnic(name)
         plain("rblAlumns") = "NO" : plain("txtGraduationYear") = ""
         plain("rblFormer") = "NO" : plain("txtPosition") = "" : plain("txtPosYears") = ""
+        plain("txtNoAttendingChild") = "0"
         Assert.Contains("<span id=""lblMessage"">Thank you: your picnic reservation was saved.</span>", Submit("PicnicForm.aspx", "PicnicForm1$", "btnSave", plain))
         Assert.Contains("<span id=""lblMessage"">Thank you: your picnic reservation was saved.</span>", Submit("PicnicForm.aspx", "PicnicForm1$", "btnSave", Picnic(name)))
-        Assert.Equal("2" & vbTab & "3" & vbTab & "0" & vbTab & "NULL" & vbTab & "0" & vbLf & "2" & vbTab & "3" & vbTab & "1" & vbTab & "1985" & vbTab & "1",
+        Assert.Equal("2" & vbTab & "0" & vbTab & "0" & vbTab & "NULL" & vbTab & "0" & vbLf & "2" & vbTab & "3" & vbTab & "1" & vbTab & "1985" & vbTab & "1",
                      Site.Sql("SELECT AttendingsAdult, AttendingsChildren, Alumnus, GraduateYear, Former FROM as_PicnicForm WHERE LastName = '" & name & "' ORDER BY ID").Trim())
         AssertMailed("picnic@localhost", "filled by <B>" & name & " ")
     End Sub
