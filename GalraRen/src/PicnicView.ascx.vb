@@ -64,6 +64,7 @@ Public MustInherit Class PicnicView
                 .CommandText = "Select * from as_PicnicForm where ID=" & _PicnicID
                 .Connection = conn
                 .CommandType = CommandType.Text
+                Try
                 If conn.State = ConnectionState.Closed Then conn.Open()
                 dr = .ExecuteReader
                 ' Only the first matching row is displayed.
@@ -94,8 +95,11 @@ Public MustInherit Class PicnicView
                     If conn.State = ConnectionState.Open Then conn.Close()
                     Exit Sub
                 End If
+                Finally
+                    If Not dr Is Nothing Then dr.Close()
+                    If conn.State = ConnectionState.Open Then conn.Close()
+                End Try
             End With
-            If conn.State = ConnectionState.Open Then conn.Close()
 
         End If
 
