@@ -106,8 +106,10 @@ Public Class SiteSearch
             ' Each word becomes its own parameter, @p0, @p1 and so on. With two words and Or this
             ' builds "CharIndex(@p0,Body) > 0 Or CharIndex(@p1,Body) > 0 Or", and the trailing
             ' operator is cut below.
-            sWhere &= " CharIndex(@p" & CStr(iParam) & "," & sColumn & ") > 0 " & SOp
-            sSelect &= " CharIndex(@p" & CStr(iParam) & "," & sColumn & ") ,"
+            If sItem.Length > 0 Then
+                sWhere &= " CharIndex(@p" & CStr(iParam) & "," & sColumn & ") > 0 " & SOp
+                sSelect &= " CharIndex(@p" & CStr(iParam) & "," & sColumn & ") ,"
+            End If
             iParam += 1
         Next
         sWhere = Trim(sWhere)
@@ -146,6 +148,9 @@ Public Class SiteSearch
 
         Dim dr As SqlDataReader
         dr = myCommand.ExecuteReader
+        If dr Is Nothing Then
+            Exit Sub
+        End If
 
         Dim newRow(3) As Object
         Dim intStartSearch As Integer = 0
@@ -192,7 +197,7 @@ Public Class SiteSearch
                 iLengthText = PageText.Length
                 If iFullText = 0 Then
                     PageText = Left(PageText, iLengthText)
-                    If PageText.Length > iLengthText Then
+                    If Len(CStr(dr(sColumn))) > iLengthText Then
                         addDots = 0
                     End If
                 ElseIf iFullText <> 0 Then

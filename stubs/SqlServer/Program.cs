@@ -757,8 +757,8 @@ sealed class Session(TcpClient client, string mariaBase)
         s = Regex.Replace(s, @"\bgetdate\s*\(\s*\)", "now()", I);
         // NEWID() -> UUID()
         s = Regex.Replace(s, @"\bnewid\s*\(\s*\)", "uuid()", I);
-        // CHARINDEX(a,b) -> LOCATE(a,b), same argument order
-        s = Regex.Replace(s, @"\bcharindex\s*\(", "locate(", I);
+        // CHARINDEX(a,b) -> LOCATE(a,b), same argument order; an empty a is found nowhere (0), where LOCATE gives 1
+        s = Regex.Replace(s, @"\bcharindex\s*\(([^,()]+),([^()]+)\)", "if(char_length($1)=0,0,locate($1,$2))", I);
         // convert(nvarchar(12),d,106) -> DATE_FORMAT(d,'%d %b %Y'), style 106 is "dd mon yyyy"
         s = Regex.Replace(s, @"\bconvert\s*\(\s*n?varchar\s*\(\s*\d+\s*\)\s*,\s*([^,]+?)\s*,\s*106\s*\)", "DATE_FORMAT($1,'%d %b %Y')", I);
         // FROM(table) -> FROM table

@@ -28,5 +28,8 @@ Public Class DatabaseJobsTests
         page = browser.Click("btnSearch", New Dictionary(Of String, String) From {{"txtSearchText", word & " library"}, {"RBL_SearchType", "All"}})
         Assert.Contains(">Bake sale</a>", page)
         Assert.DoesNotContain(">Car wash</a>", page)
+        ' Two spaces between the words still search for both.
+        page = browser.Click("btnSearch", New Dictionary(Of String, String) From {{"txtSearchText", word & "  library"}, {"RBL_SearchType", "All"}})
+        Assert.Contains(">Bake sale</a>", page)
     End Sub
 End Class
