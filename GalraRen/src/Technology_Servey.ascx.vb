@@ -204,12 +204,15 @@ Public Class Technology_Servey
             End With
         Catch ex As Exception
             Response.Write(ex.ToString)
+            If Connection.State = ConnectionState.Open Then
+                Connection.Close()
+            End If
             RaiseEvent ServeyError()
             Exit Sub
         End Try
 
         ' Mail is attempted only when the looked-up address text is non-blank after trimming.
-        If popupMailAddress.Trim.Length > 0 Then
+        If Not popupMailAddress Is Nothing AndAlso popupMailAddress.Trim.Length > 0 Then
             Try
                 ' Any failure while building or sending the mail is swallowed, so the visitor
                 ' still gets ServeyAdded.
