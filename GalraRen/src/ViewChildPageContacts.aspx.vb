@@ -1000,7 +1000,7 @@ Public Class ViewChildPageContacts
 
         If e.Item.ItemType = ListItemType.Header Then Return
 
-        If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.EditItem Then
+        If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.AlternatingItem Or e.Item.ItemType = ListItemType.EditItem Then
             Dim lnkbutt As LinkButton = CType(e.Item.Cells(3).Controls(0), LinkButton)
             lnkbutt.Attributes.Add("onClick", "return confirm('Are you you sure to delete this contact?');")
         End If
@@ -1151,7 +1151,7 @@ Public Class ViewChildPageContacts
     Private Sub DG_RelatedLinks_ItemCreated(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles DG_RelatedLinks.ItemCreated
         If e.Item.ItemType = ListItemType.Header Then Return
 
-        If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.EditItem Then
+        If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.AlternatingItem Or e.Item.ItemType = ListItemType.EditItem Then
             Dim lnkbutt As LinkButton = CType(e.Item.Cells(3).Controls(0), LinkButton)
             lnkbutt.Attributes.Add("onClick", "return confirm('Are you you sure to delete this link?');")
         End If
@@ -1173,6 +1173,7 @@ Public Class ViewChildPageContacts
 
                 Try
                     extension = System.IO.Path.GetExtension(file.FileName)
+                    If Not IsImageExtension(extension) Then Exit Try
                     TopImageStoragePath = "\contents\images\" & Trim(Me.lblPageID.Text) & "top" & extension
 
                     file.SaveAs(Server.MapPath("..") & TopImageStoragePath)
@@ -1224,6 +1225,7 @@ Public Class ViewChildPageContacts
 
                 Try
                     extension = System.IO.Path.GetExtension(file.FileName)
+                    If Not IsImageExtension(extension) Then Exit Try
                     RightImageStoragePath = "\contents\images\" & Trim(Me.lblPageID.Text) & "right" & extension
 
                     file.SaveAs(Server.MapPath("..") & RightImageStoragePath)
@@ -1338,7 +1340,7 @@ Public Class ViewChildPageContacts
                 End Try
                 Conn.Open()
             End If
-            filepath = .ExecuteScalar
+            filepath = Convert.ToString(.ExecuteScalar)
             If filepath.Length > 0 Then
                 Try
                     '/ Remove the first .
@@ -1384,7 +1386,7 @@ Public Class ViewChildPageContacts
                 End Try
                 Conn.Open()
             End If
-            filepath = .ExecuteScalar
+            filepath = Convert.ToString(.ExecuteScalar)
             If filepath.Length > 0 Then
                 Try
                     filepath = filepath.Substring(1)
@@ -1682,21 +1684,19 @@ Public Class ViewChildPageContacts
 
                 GetIDAdapter = New SqlDataAdapter(GetIDCommand_selection)
                 GetIDAdapter.Fill(ds_selection)
+                pagename = "" : body = "" : bodyheading = "" : toppicture = "" : rightpicture = "" : rightpicturedesc = "" : pagetype = ""
                 Try
                     pagename = ds_selection.Tables(0).Rows(row)("PageName")
-                    pagename = ReplaceQuotes(pagename)
                 Catch
 
                 End Try
                 Try
                     body = ds_selection.Tables(0).Rows(row)("Body")
-                    body = ReplaceQuotes(body)
                 Catch
 
                 End Try
                 Try
                     bodyheading = ds_selection.Tables(0).Rows(row)("BodyHeading")
-                    bodyheading = ReplaceQuotes(bodyheading)
                 Catch
 
                 End Try
@@ -1734,7 +1734,7 @@ Public Class ViewChildPageContacts
 
                 stringcommand = "insert into as_pages ( PageName,Body,BodyHeading,TopPicture,RightPicture,"
                 stringcommand &= "ParentID,RightPicDesc,PageType,CanDelete)values(@PageName,@Body,@BodyHeading,@TopPicture"
-                stringcommand &= ",@RightPicture," & ID & ",@RightPicDesc,@PageType," & chkvalue & ")"
+                stringcommand &= ",@RightPicture," & ID & ",@RightPicDesc,@PageType," & chkvalue & "); Select @@identity;"
                 insertcommand.CommandText = stringcommand
                 insertcommand.Parameters.Clear()
                 insertcommand.Parameters.AddWithValue("@PageName", pagename & "")
@@ -1755,8 +1755,8 @@ Public Class ViewChildPageContacts
                     Conn.Open()
                 End If
 
-                insertcommand.ExecuteNonQuery()
-                GetIDCommand_selection.CommandText = "select ID from as_pages where (PageName = null or PageName = @PageName) AND (Body Like null or Body Like @Body) AND (BodyHeading = null or BodyHeading= @BodyHeading) AND (TopPicture = null or TopPicture=@TopPicture) AND ( RightPicture = null or RightPicture = @RightPicture) AND (ParentID =" & ID & ") AND (RightPicDesc = null or RightPicDesc=@RightPicDesc) AND ( PageType = @PageType) AND (CanDelete = " & chkvalue & ")"
+                checkid = Convert.ToInt32(insertcommand.ExecuteScalar())
+                GetIDCommand_selection.CommandText = "select ID from as_pages where ID = " & checkid
                 GetIDCommand_selection.Parameters.Clear()
                 GetIDCommand_selection.Parameters.AddWithValue("@PageName", pagename & "")
                 GetIDCommand_selection.Parameters.AddWithValue("@Body", body & "")
@@ -1810,6 +1810,13 @@ Public Class ViewChildPageContacts
             aPos = InStr(aPos + 2, chkStr, "'")
         Loop
         Return chkStr
+    End Function
+    Private Function IsImageExtension(ByVal extension As String) As Boolean
+        Select Case (extension & "").ToLower()
+            Case ".gif", ".jpg", ".jpeg", ".png", ".bmp"
+                Return True
+        End Select
+        Return False
     End Function
     Private Sub CopyChildPages(ByVal pageno_des As Integer, ByVal pageno_source As Integer)
     End Sub

@@ -148,12 +148,14 @@ Public Class AdminContentTests
         Dim name = Site.Unique("sh")
         Try
             Dim page268 = NewPage(admin, "268", name)
-            NewPage(admin, page268, name & " child")
+            Dim child = NewPage(admin, page268, name & " child")
+            Site.Sql("UPDATE as_Pages SET PageName = 'Ann''s " & name & " child' WHERE ID = " & child)
             admin.GetPage("admins/MgrContent.aspx?Level=1&ID=" & page268)
             admin.Click("btnUpdate", Fields("txtPageName", name, "txtPageHeading", name, "EWE1HTMLCONTENT", "<p>First " & name & "</p>"))
             Dim copy = Site.Sql("SELECT ID FROM as_Pages WHERE ParentID = 222 AND PageName = '" & name & "'").Trim()
             Assert.Contains("<p>First " & name & "</p></div>", admin.GetPage("admins/MgrContent.aspx?Level=1&ID=" & copy))
             Assert.Contains(name & " child", admin.GetPage("admins/linkmgr.aspx?ID=" & copy))
+            Assert.Equal("Ann's " & name & " child", Site.Sql("SELECT PageName FROM as_Pages WHERE ParentID = " & copy).Trim())
 
             ' Saved in the copy, the page comes back into the first tree with its child.
             admin.GetPage("admins/MgrContent.aspx?Level=1&ID=" & copy)
