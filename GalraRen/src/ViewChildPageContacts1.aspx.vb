@@ -114,7 +114,7 @@ Public Class ViewChildPageContacts1
         '
         'Conn
         '
-        Me.Conn.ConnectionString = "data source=203.0.113.10;user id=sa;password=<password>;initial catalog=online_galraren"
+        Me.Conn.ConnectionString = System.Configuration.ConfigurationSettings.AppSettings("sConnection")
         '
         'cmdCL_Select
         '
@@ -898,7 +898,7 @@ Public Class ViewChildPageContacts1
                                         Next
 
                                         ltxt = ltxt & "</table>"
-                                    Else
+                                    ElseIf Not (CType(Request("Level"), Integer) = 4 And LevelThreeID = CType(dsgCDP.Tables("level2").Rows(kt)("id"), Integer)) Then
                                         lcss = "nav3linkoff"
                                     End If
                                     If CType(Request("Level"), Integer) = 2 And CType(Request("ID"), Integer) = CType(dsgCDP.Tables("level2").Rows(kt)("ID"), Integer) Then
@@ -918,7 +918,7 @@ Public Class ViewChildPageContacts1
                                         Next
                                         ltxt = ltxt & "<tr><td><img src='images/spacer.gif' width=10 height=1><a href='#' class='nav1linkhigh' onClick='return OpenWindow(" & CType(dsgCDP.Tables("level2").Rows(kt)("ID"), Integer) & ");'>Manage Links</a></td></tr>"
                                         ltxt = ltxt & "</table>"
-                                    Else
+                                    ElseIf CType(Request("Level"), Integer) = 2 Then
                                         lcss = "nav3linkoff"
                                     End If
 
@@ -1241,26 +1241,28 @@ Public Class ViewChildPageContacts1
 
                 Try
                     PageName = childcheckinds.Tables(0).Rows(childcheckin)("PageName")
-                    PageName = ReplaceQuotes(PageName)
+                    PageName = Trim(PageName)
                 Catch
                 End Try
                 Try
                     Body = childcheckinds.Tables(0).Rows(childcheckin)("Body")
-                    Body = ReplaceQuotes(Body)
+                    Body = Trim(Body)
                 Catch
                 End Try
                 Try
                     BodyHeading = childcheckinds.Tables(0).Rows(childcheckin)("BodyHeading")
-                    BodyHeading = ReplaceQuotes(BodyHeading)
+                    BodyHeading = Trim(BodyHeading)
                 Catch
                 End Try
                 Try
                     TopPicture = childcheckinds.Tables(0).Rows(childcheckin)("TopPicture")
                 Catch
+                    TopPicture = ""
                 End Try
                 Try
                     RightPlcture = childcheckinds.Tables(0).Rows(childcheckin)("RightPicture")
                 Catch
+                    RightPlcture = ""
                 End Try
                 Try
                     pid = Newparentpageno
@@ -1269,10 +1271,12 @@ Public Class ViewChildPageContacts1
                 Try
                     RightPicDesc = childcheckinds.Tables(0).Rows(childcheckin)("RightPicDesc")
                 Catch
+                    RightPicDesc = ""
                 End Try
                 Try
                     Pagetype = childcheckinds.Tables(0).Rows(childcheckin)("PageType")
                 Catch
+                    Pagetype = ""
                 End Try
                 Try
                     Candelete = 1
@@ -1282,6 +1286,7 @@ Public Class ViewChildPageContacts1
                 strInsCmd = "insert into as_pages ( PageName,Body,BodyHeading,TopPicture,RightPicture,"
                 strInsCmd &= "ParentID,RightPicDesc,PageType,CanDelete)values(@PageName,@Body,@BodyHeading,@TopPicture"
                 strInsCmd &= ",@RightPicture," & pid & ",@RightPicDesc,@PageType," & Candelete & ")"
+                strInsCmd &= "; Select @@identity;"
                 InsCmd.CommandText = strInsCmd
                 InsCmd.CommandType = CommandType.Text
                 InsCmd.Connection = Me.Conn
@@ -1296,10 +1301,10 @@ Public Class ViewChildPageContacts1
                     End Try
                     Conn.Open()
                 End If
-                InsCmd.ExecuteNonQuery()
+                NewPageid = Convert.ToInt32(InsCmd.ExecuteScalar())
 
 
-                childcheckinCmd.CommandText = "select ID from as_pages where (PageName = null or PageName = @PageName) AND (Body Like null or Body Like @Body) AND (BodyHeading = null or BodyHeading= @BodyHeading) AND (TopPicture = null or TopPicture=@TopPicture) AND ( RightPicture = null or RightPicture = @RightPicture) AND (ParentID =" & pid & ") AND (RightPicDesc = null or RightPicDesc=@RightPicDesc) AND ( PageType = @PageType) AND (CanDelete = " & Candelete & ")"
+                childcheckinCmd.CommandText = "select ID from as_pages where ID = " & NewPageid
                 childcheckinCmd.CommandType = CommandType.Text
                 childcheckinCmd.Connection = Me.Conn
                 AddPageParameters(childcheckinCmd, PageName, Body, BodyHeading, TopPicture, RightPlcture, RightPicDesc, Pagetype)
@@ -1363,7 +1368,7 @@ Public Class ViewChildPageContacts1
         If e.Item.ItemType = ListItemType.Header Then
             Exit Sub
         End If
-        If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.EditItem Then
+        If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.AlternatingItem Or e.Item.ItemType = ListItemType.EditItem Then
             Dim lb As LinkButton = CType(CType(e.Item, TableRow).Cells(3).Controls(0), LinkButton)
             lb.Attributes.Add("onClick", "return confirm('Are you you sure to delete this contact?');")
         End If
@@ -1530,7 +1535,7 @@ Public Class ViewChildPageContacts1
         If e.Item.ItemType = ListItemType.Header Then
             Exit Sub
         End If
-        If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.EditItem Then
+        If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.AlternatingItem Or e.Item.ItemType = ListItemType.EditItem Then
             Dim lb As LinkButton = CType(CType(e.Item, TableRow).Cells(3).Controls(0), LinkButton)
             lb.Attributes.Add("onClick", "return confirm('Are you you sure to delete this link?');")
         End If
@@ -1709,7 +1714,7 @@ Public Class ViewChildPageContacts1
                 End Try
                 Conn.Open()
             End If
-            lPicture = .ExecuteScalar
+            lPicture = Convert.ToString(.ExecuteScalar)
 
             If lPicture.Length > 0 Then
                 Try
@@ -1759,7 +1764,7 @@ Public Class ViewChildPageContacts1
                 Conn.Open()
             End If
 
-            lPicture = .ExecuteScalar
+            lPicture = Convert.ToString(.ExecuteScalar)
 
             If lPicture.Length > 0 Then
                 Try
