@@ -111,12 +111,14 @@ Public MustInherit Class ViewClassAssignment
 		If Not Page.IsPostBack Then
 			If Visible Then
 				Dim sAttachment As String
+				If Request("ID") Is Nothing OrElse Request("AsignID") Is Nothing Then Exit Sub
 
                    With daClassAssignment
                        .SelectCommand.Parameters("@ClassID").Value = Request("ID").ToString
                        .SelectCommand.Parameters("@AID").Value = Request("AsignID").ToString
                        .Fill(DsClassAssignments1)
                    End With
+				If DsClassAssignments1.Tables(0).Rows.Count = 0 Then Exit Sub
 				sAttachment = DsClassAssignments1.Tables(0).Rows(0)("Attachment").ToString
 				If sAttachment.Trim.Length > 0 Then
 					lnkAttachment.CommandArgument = sAttachment

@@ -81,6 +81,10 @@ Public Class ClassViewTests
         visitor.Post(New Dictionary(Of String, String) From {{"__EVENTTARGET", "ViewClassAssignment1$lnkAttachment"}})
         Assert.Matches("^/contents/Assignments/notes_\d+\.txt$", visitor.LastUrl)
         Assert.Equal("text of notes.txt", visitor.LastPage)
+        ' A link to an assignment that is not there shows the page without one.
+        page = visitor.GetPage("ViewClassAssignment.aspx?ID=" & made.Item2 & "&AsignID=" & (CInt(id) + 100000))
+        Assert.Equal(Net.HttpStatusCode.OK, visitor.Status)
+        Assert.DoesNotContain(title, page)
     End Sub
 
     <Fact>
