@@ -65,7 +65,8 @@ Public Class AdminFileManager
             resultDirs.Close()
 
             getAllDirs()
-            getFilesCount().Close()
+            Dim dtrCount As SqlDataReader = getFilesCount()
+            If Not dtrCount Is Nothing Then dtrCount.Close()
 
             If Not (Request.QueryString("del_file") = "") Then
                 DeleteFile(CType(Request.QueryString("del_file"), Integer))

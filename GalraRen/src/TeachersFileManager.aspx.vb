@@ -51,7 +51,8 @@ Public Class TeachersFileManager
             End While
             resultDirs.Close()
             getAllDirs()
-            getFilesCount().Close()
+            Dim dtrCount As SqlDataReader = getFilesCount()
+            If Not dtrCount Is Nothing Then dtrCount.Close()
             If Request.QueryString("del_file") <> "" Then
                 DeleteFile(CInt(Request.QueryString("del_file")))
             End If
@@ -197,6 +198,7 @@ Public Class TeachersFileManager
     Function getFileCount(ByVal dirid As Integer) As Integer
         Dim res As SqlDataReader
         res = getFilesCount()
+        If res Is Nothing Then Return 0
         While res.Read
             If res("dirid") = dirid Then
                 getFileCount = res("total")

@@ -138,6 +138,7 @@ Public Class ViewFiles
         Dim iCount As Integer
         Dim dtr As SqlClient.SqlDataReader
         dtr = Me.getFilesCount()
+        If dtr Is Nothing Then Return iCount
         Do While dtr.Read
             If dtr("dirid") = dirid Then
                 iCount = CInt(dtr("total"))
@@ -179,7 +180,8 @@ Public Class ViewFiles
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Not Page.IsPostBack Then
             Call getAllDirs()
-            Call getFilesCount().Close()
+            Dim dtrCount As SqlClient.SqlDataReader = getFilesCount()
+            If Not dtrCount Is Nothing Then dtrCount.Close()
             If Request.QueryString("down_file") <> "" Then
                 DownloadFile(CInt(Request.QueryString("down_file")))
                 Response.End()
