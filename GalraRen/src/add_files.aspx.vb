@@ -81,6 +81,10 @@ Public Class add_files
         If Not postedFile Is Nothing Then
             Try
                 filename = Path.GetFileName(postedFile.FileName)
+                If IsServerExecutable(filename) Then
+                    Response.Write("File type not allowed: " & HttpUtility.HtmlEncode(filename))
+                    Exit Sub
+                End If
                 postedFile.SaveAs(savefile & filename)
                 save_file(name, dirid, classid, actualname)
             Catch ex As Exception
@@ -88,10 +92,16 @@ Public Class add_files
             End Try
         End If
     End Sub
+    Private Function IsServerExecutable(ByVal filename As String) As Boolean
+        Dim blocked As String() = {".aspx", ".asp", ".asa", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".idc", ".htr", ".shtml", ".shtm", ".stm", ".svc", ".soap", ".rem", ".xamlx", ".xoml", ".rules", ".cshtml", ".vbhtml", ".php"}
+        If filename.IndexOf(":"c) >= 0 Then Return True
+        Dim ext As String = Path.GetExtension(filename.TrimEnd("."c, " "c)).ToLower()
+        Return Array.IndexOf(blocked, ext) >= 0
+    End Function
     Private Sub save_file(ByRef filename As String, ByRef dirid As Integer, ByRef classid As Integer, ByVal actualname As String)
 
+        Dim Myconn As New SqlConnection
         Try
-            Dim Myconn As New SqlConnection
             Dim MyCommand As SqlCommand
             Myconn.ConnectionString = ConfigurationSettings.AppSettings("sConnection")
             MyCommand = New SqlCommand("as_InsertDocumentFile", Myconn)
@@ -118,6 +128,8 @@ Public Class add_files
             Myconn.Close()
         Catch ex As Exception
             Response.Write(ex.ToString)
+        Finally
+            Myconn.Close()
         End Try
 
     End Sub
