@@ -201,8 +201,8 @@ Public Class changePassword1
                 cmdcommand.Parameters.AddWithValue("@NewPassword", txtPassword.Text)
                 cmdcommand.Parameters.AddWithValue("@OldPassword", txtUserName.Text)
                 cmdcommand.Connection = MyConnection
-                inserresult = cmdcommand.ExecuteScalar
-                If (Not inserresult) <> 0 Then
+                inserresult = cmdcommand.ExecuteNonQuery
+                If inserresult <> 0 Then
                     lblmessage.Text = "Password is successfully changed."
                     Response.Redirect("default.aspx")
                 Else
