@@ -116,8 +116,8 @@ Public Class MgrClassAssignments
 
         If e.Item.ItemType = ListItemType.Pager Then
 
-            If IsNothing(Me.DsClassAssignments1) AndAlso _
-               (Me.DsClassAssignments1.Tables("GetClassAssignment").Rows.Count < DG_Assignments.PageSize) Then
+            If Not IsNothing(Me.DsClassAssignments1) AndAlso _
+               (Me.DsClassAssignments1.Tables("GetClassAssignment").Rows.Count <= DG_Assignments.PageSize) Then
                 e.Item.Visible = False
             End If
         End If
@@ -219,6 +219,9 @@ Public Class MgrClassAssignments
             daClassAssignments.SelectCommand.Parameters("@ClassID").Value = Session("ClassPageID").ToString
             daClassAssignments.SelectCommand.Parameters("@AID").Value = 0
             daClassAssignments.Fill(Me.DsClassAssignments1)
+            If DG_Assignments.CurrentPageIndex > 0 AndAlso DG_Assignments.CurrentPageIndex * DG_Assignments.PageSize >= Me.DsClassAssignments1.Tables("GetClassAssignment").Rows.Count Then
+                DG_Assignments.CurrentPageIndex = Math.Max(0, (Me.DsClassAssignments1.Tables("GetClassAssignment").Rows.Count - 1) \ DG_Assignments.PageSize)
+            End If
 
             DG_Assignments.DataSource = New DataView(Me.DsClassAssignments1.Tables("GetClassAssignment"), "", CStr(Me.ViewState("SortBy")) & CStr(Me.ViewState("Direction")), DataViewRowState.CurrentRows)
             DG_Assignments.DataBind()

@@ -79,7 +79,10 @@ Public Class PublicFormsTests
         Assert.Contains("<span id=""AlumniForm1_lblEmailError"">Invalid email address was entered</span>", page)
         Assert.Equal("0", Count("as_AlumniForm", "LastName = '" & name & "'"))
 
-        page = Submit("AlumniForm.aspx", "AlumniForm1$", "btnSave", Alumni(name))
+        ' A top-level domain of more than four letters is a valid address.
+        fields = Alumni(name)
+        fields("txtEmail") = "amy@galway.school"
+        page = Submit("AlumniForm.aspx", "AlumniForm1$", "btnSave", fields)
         Assert.Contains("<span id=""lblMessage"">Thank you: your alumni form was saved.</span>", page)
         Assert.Equal("Amy" & vbTab & "1999" & vbTab & "555" & vbTab & "Galway" & vbTab & "Central High" & vbTab & "State College",
                      Site.Sql("SELECT FirstName, YearGraduated, PhoneExt, PermCity, HighSchool, GraduationCollege FROM as_AlumniForm WHERE LastName = '" & name & "'").Trim())
@@ -102,13 +105,15 @@ Public Class PublicFormsTests
         Next
         Assert.Equal("0", Count("as_PicnicForm", "LastName = '" & name & "'"))
 
-        ' Neither alumnus nor former staff: the year and the position may stay empty.
+        ' Neither alumnus nor former staff: the year and the position may stay empty. A family
+        ' of adults books no children.
         Dim plain = Picnic(name)
         plain("rblAlumns") = "NO" : plain("txtGraduationYear") = ""
         plain("rblFormer") = "NO" : plain("txtPosition") = "" : plain("txtPosYears") = ""
+        plain("txtNoAttendingChild") = "0"
         Assert.Contains("<span id=""lblMessage"">Thank you: your picnic reservation was saved.</span>", Submit("PicnicForm.aspx", "PicnicForm1$", "btnSave", plain))
         Assert.Contains("<span id=""lblMessage"">Thank you: your picnic reservation was saved.</span>", Submit("PicnicForm.aspx", "PicnicForm1$", "btnSave", Picnic(name)))
-        Assert.Equal("2" & vbTab & "3" & vbTab & "0" & vbTab & "NULL" & vbTab & "0" & vbLf & "2" & vbTab & "3" & vbTab & "1" & vbTab & "1985" & vbTab & "1",
+        Assert.Equal("2" & vbTab & "0" & vbTab & "0" & vbTab & "NULL" & vbTab & "0" & vbLf & "2" & vbTab & "3" & vbTab & "1" & vbTab & "1985" & vbTab & "1",
                      Site.Sql("SELECT AttendingsAdult, AttendingsChildren, Alumnus, GraduateYear, Former FROM as_PicnicForm WHERE LastName = '" & name & "' ORDER BY ID").Trim())
         AssertMailed("picnic@localhost", "filled by <B>" & name & " ")
     End Sub
