@@ -190,9 +190,6 @@ Public Class ClientMenu
         lit.Text &= "</ul>"
 
         menuDiv.Controls.Add(lit)
-        If Conn.State = ConnectionState.Open Then
-            Conn.Close()
-        End If
 
     End Sub
 

@@ -172,7 +172,7 @@ Partial Public Class MgrClassAssignment
             If Not (aFile.FileName = "") AndAlso aFile.ContentLength > 0 Then
                 sNewFileName = Path.GetFileNameWithoutExtension(aFile.FileName)
                 sExtension = Path.GetExtension(aFile.FileName)
-                If IsBlockedExtension(sExtension) Then
+                If add_files.IsServerExecutable(Path.GetFileName(aFile.FileName)) Then
                     Me.lblError.Text = "<p>Error Occured, This file type is not allowed!</p>"
                     Me.lblError.Visible = True
                     Return
@@ -222,7 +222,7 @@ Partial Public Class MgrClassAssignment
             Dim sqlCmd1 As New SqlCommand
             If Not (aFile.FileName = "") AndAlso aFile.ContentLength > 0 Then
                 'User uploaded a "new" attachemnet
-                If IsBlockedExtension(Path.GetExtension(aFile.FileName)) Then
+                If add_files.IsServerExecutable(Path.GetFileName(aFile.FileName)) Then
                     Me.lblError.Text = "<p>Error Occured, This file type is not allowed!</p>"
                     Me.lblError.Visible = True
                     Return
@@ -374,13 +374,6 @@ Partial Public Class MgrClassAssignment
     Private Sub lnkAttachment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lnkAttachment.Click
         Response.Redirect("../contents/Assignments/" & lnkAttachment.CommandArgument, True)
     End Sub
-
-    Private Function IsBlockedExtension(ByVal sExtension As String) As Boolean
-        Dim sExt As String = sExtension.Trim.TrimEnd("."c, " "c).ToLowerInvariant
-        If sExt.IndexOf(":"c) >= 0 Then Return True
-        Dim aBlocked() As String = {".aspx", ".asp", ".asa", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".idc", ".htr", ".shtml", ".shtm", ".stm", ".svc", ".soap", ".rem", ".xamlx", ".xoml", ".rules", ".cshtml", ".vbhtml", ".php"}
-        Return Array.IndexOf(aBlocked, sExt) >= 0
-    End Function
 
     Private Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Unload
         If Me.SqlConn.State = ConnectionState.Open Then

@@ -1646,7 +1646,6 @@ Public Class ViewChildPageContacts
 
         Dim ds As New DataSet()
         Dim ds_selection As New DataSet()
-        Dim ds_insertcommand As New DataSet()
         Dim stringcommand As String
         Dim chkscompany As String
         Dim chkemployee As String
@@ -1756,37 +1755,6 @@ Public Class ViewChildPageContacts
                 End If
 
                 checkid = Convert.ToInt32(insertcommand.ExecuteScalar())
-                GetIDCommand_selection.CommandText = "select ID from as_pages where ID = " & checkid
-                GetIDCommand_selection.Parameters.Clear()
-                GetIDCommand_selection.Parameters.AddWithValue("@PageName", pagename & "")
-                GetIDCommand_selection.Parameters.AddWithValue("@Body", body & "")
-                GetIDCommand_selection.Parameters.AddWithValue("@BodyHeading", bodyheading & "")
-                GetIDCommand_selection.Parameters.AddWithValue("@TopPicture", toppicture & "")
-                GetIDCommand_selection.Parameters.AddWithValue("@RightPicture", rightpicture & "")
-                GetIDCommand_selection.Parameters.AddWithValue("@RightPicDesc", rightpicturedesc & "")
-                GetIDCommand_selection.Parameters.AddWithValue("@PageType", pagetype & "")
-                GetIDCommand_selection.CommandType = CommandType.Text
-                GetIDCommand_selection.Connection = Conn
-                If Conn.State = ConnectionState.Closed Then
-                    Dim sconn As String = System.Configuration.ConfigurationSettings.AppSettings("sConnection")
-                    Try
-                        Conn.ConnectionString = sconn
-                    Catch ex As Exception
-                    End Try
-                    Conn.Open()
-                End If
-
-                ds_insertcommand = New DataSet()
-                GetIDAdapter = New SqlDataAdapter(GetIDCommand_selection)
-                GetIDAdapter.Fill(ds_insertcommand)
-
-                If ds_insertcommand.Tables(0).Rows.Count > 0 Then
-                    Try
-                        checkid = System.Convert.ToInt32(ds_insertcommand.Tables(0).Rows(0)("ID").ToString())
-                    Catch
-
-                    End Try
-                End If
                 InsertChildPagesData(System.Convert.ToInt32(ds_selection.Tables(0).Rows(row)("ID").ToString()), childpageno, checkid)
 
             Next row

@@ -1197,7 +1197,7 @@ Public Class ViewChildPageContacts1
     Private Sub InsertChildPagesData(ByVal childpageno As Integer, ByVal parentpageno As Integer, ByVal Newparentpageno As Integer)
         Dim checkParentCmd, InsCmd, childcheckinCmd As New SqlClient.SqlCommand
         Dim childcheckinda As New SqlClient.SqlDataAdapter
-        Dim checkParentds, childcheckinds, NewIDds As New DataSet
+        Dim checkParentds, childcheckinds As New DataSet
         Dim PageName, Body, BodyHeading, TopPicture, RightPlcture, RightPicDesc, Pagetype As String
         Dim pid As Integer
         Dim NewPageid As Integer
@@ -1304,29 +1304,6 @@ Public Class ViewChildPageContacts1
                 NewPageid = Convert.ToInt32(InsCmd.ExecuteScalar())
 
 
-                childcheckinCmd.CommandText = "select ID from as_pages where ID = " & NewPageid
-                childcheckinCmd.CommandType = CommandType.Text
-                childcheckinCmd.Connection = Me.Conn
-                AddPageParameters(childcheckinCmd, PageName, Body, BodyHeading, TopPicture, RightPlcture, RightPicDesc, Pagetype)
-                If Conn.State = ConnectionState.Closed Then
-                    Dim sConnection As String
-                    sConnection = System.Configuration.ConfigurationSettings.AppSettings("sConnection")
-                    Try
-                        Conn.ConnectionString = sConnection
-                    Catch ex As Exception
-                    End Try
-                    Conn.Open()
-                End If
-                NewIDds = New DataSet
-                childcheckinda = New SqlClient.SqlDataAdapter(childcheckinCmd)
-                childcheckinda.Fill(NewIDds)
-
-                If NewIDds.Tables(0).Rows.Count > 0 Then
-                    Try
-                        NewPageid = Convert.ToInt32(NewIDds.Tables(0).Rows(0)("ID").ToString())
-                    Catch
-                    End Try
-                End If
                 InsertChildPagesData(Convert.ToInt32(childcheckinds.Tables(0).Rows(childcheckin)("ID").ToString()), childpageno, NewPageid)
             Next
         End If

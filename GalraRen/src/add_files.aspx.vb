@@ -92,7 +92,10 @@ Public Class add_files
             End Try
         End If
     End Sub
-    Private Function IsServerExecutable(ByVal filename As String) As Boolean
+    ''' <summary>
+    ''' A file of a type that the web server runs as code, which no upload may store.
+    ''' </summary>
+    Friend Shared Function IsServerExecutable(ByVal filename As String) As Boolean
         Dim blocked As String() = {".aspx", ".asp", ".asa", ".ashx", ".asmx", ".axd", ".cer", ".cdx", ".idc", ".htr", ".shtml", ".shtm", ".stm", ".svc", ".soap", ".rem", ".xamlx", ".xoml", ".rules", ".cshtml", ".vbhtml", ".php"}
         If filename.IndexOf(":"c) >= 0 Then Return True
         Dim ext As String = Path.GetExtension(filename.TrimEnd("."c, " "c)).ToLower()
@@ -125,7 +128,6 @@ Public Class add_files
 
             Myconn.Open()
             MyCommand.ExecuteNonQuery()
-            Myconn.Close()
         Catch ex As Exception
             Response.Write(ex.ToString)
         Finally
