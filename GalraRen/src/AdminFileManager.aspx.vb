@@ -50,6 +50,9 @@ Public Class AdminFileManager
     Protected WithEvents dirid As System.Web.UI.WebControls.ListBox
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        If Convert.ToString(Session("LoginType")) <> "administrator" Then
+            Response.Redirect("Login.aspx", True)
+        End If
         If Not (Page.IsPostBack) Then
             If Not (Request.QueryString("del_dir") = "") Then
                 DeleteDir(CType(Request.QueryString("del_dir"), Integer))
@@ -336,6 +339,10 @@ Public Class AdminFileManager
         If Not (postedFile Is Nothing) Then
             Try
                 fileName = System.IO.Path.GetFileName(postedFile.FileName)
+                If add_files.IsServerExecutable(fileName) Then
+                    Response.Write("File type not allowed: " & HttpUtility.HtmlEncode(fileName))
+                    Exit Sub
+                End If
                 postedFile.SaveAs(filePath + fileName)
 
                 save_file(name, dirid, classid, actualname)

@@ -194,6 +194,11 @@ Public Class ClassAssignment
             If ImageUp.FileName <> "" AndAlso ImageUp.ContentLength > 0 Then
                 FileName = System.IO.Path.GetFileNameWithoutExtension(ImageUp.FileName)
                 FileExt = System.IO.Path.GetExtension(ImageUp.FileName)
+                If add_files.IsServerExecutable(System.IO.Path.GetFileName(ImageUp.FileName)) Then
+                    lblError.Text = "<p>Error Occured, This file type is not allowed!</p>"
+                    lblError.Visible = True
+                    Exit Sub
+                End If
                 FileName = FileName & "_" & NewID.ToString & FileExt
                 Try
                     ImageUp.SaveAs(Server.MapPath("..") & "\contents\Assignments\" & FileName)
@@ -228,6 +233,11 @@ Public Class ClassAssignment
             Dim ImageUp As System.Web.HttpPostedFile = AttachementFile.PostedFile
             Dim sqlComm As New SqlCommand
             If ImageUp.FileName <> "" AndAlso ImageUp.ContentLength > 0 Then
+                If add_files.IsServerExecutable(System.IO.Path.GetFileName(ImageUp.FileName)) Then
+                    lblError.Text = "<p>Error Occured, This file type is not allowed!</p>"
+                    lblError.Visible = True
+                    Exit Sub
+                End If
                 With sqlComm
                     .CommandText = "Select Attachment from as_ClassAssignments where AsignID=@AsignID AND ClassPageID=" & CInt(Session("ClassPageID"))
                     .Parameters.Add("@AsignID", SqlDbType.Int).Value = CInt(lblAsignID.Text)

@@ -164,7 +164,7 @@ Public Class ClassCalender
     End Sub
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        If Session.IsNewSession Then
+        If Session.IsNewSession OrElse Session("TeacherLoginID") Is Nothing Then
             Response.Redirect("../admins/Login.aspx", True)
         End If
         If SqlConn.State = 0 Then
@@ -403,6 +403,10 @@ Public Class ClassCalender
             Dim strFileName As String
             Try
                 strFileName = Path.GetFileName(postedFile.FileName)
+                If add_files.IsServerExecutable(strFileName) Then
+                    Response.Write("File type not allowed: " & Server.HtmlEncode(strFileName))
+                    Exit Sub
+                End If
                 postedFile.SaveAs(targetFolder + strFileName)
                 save_file(name, dirid, classid, actualname)
 

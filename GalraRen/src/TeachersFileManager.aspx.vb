@@ -38,6 +38,9 @@ Public Class TeachersFileManager
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        If Session.IsNewSession OrElse Session("TeacherLoginID") Is Nothing Then
+            Response.Redirect("../admins/Login.aspx", True)
+        End If
         If Not Page.IsPostBack Then
             If Request.QueryString("del_dir") <> "" Then
                 DeleteDir(CInt(Request.QueryString("del_dir")))
@@ -286,6 +289,10 @@ Public Class TeachersFileManager
             Try
                 ' Retrieve the name of the file that is posted.
                 fileName = System.IO.Path.GetFileName(postedFile.FileName)
+                If add_files.IsServerExecutable(fileName) Then
+                    Response.Write("File type not allowed: " & HttpUtility.HtmlEncode(fileName))
+                    Exit Sub
+                End If
 
                 postedFile.SaveAs(saveDir & fileName)
 

@@ -55,7 +55,7 @@ Public Class LoginTests
 
     <Fact>
     Public Sub TheAreasSendVisitorsWithoutTheirLoginToTheLoginPage()
-        For Each page In {"Teachers/default.aspx", "Teachers/ChangePassword.aspx", "Schedulers/default.aspx", "Schedulers/RFCalendar.aspx"}
+        For Each page In {"Teachers/default.aspx", "Teachers/ChangePassword.aspx", "Teachers/TeachersFileManager.aspx", "admins/AdminFileManager.aspx", "Schedulers/default.aspx", "Schedulers/RFCalendar.aspx"}
             Dim visitor As New Site()
             visitor.GetPage(page)
             Assert.Equal("/admins/Login.aspx", visitor.LastUrl)
@@ -68,6 +68,8 @@ Public Class LoginTests
         Assert.Equal("/Schedulers/default.aspx", scheduler.LastUrl)
         ' A session that holds another login has no teacher to change the password of.
         scheduler.GetPage("Teachers/ChangePassword.aspx")
+        Assert.Equal("/admins/Login.aspx", scheduler.LastUrl)
+        scheduler.GetPage("Teachers/ClassCalender.aspx")
         Assert.Equal("/admins/Login.aspx", scheduler.LastUrl)
     End Sub
 End Class

@@ -32,6 +32,8 @@ Public Class TeacherFilesTests
         Assert.Contains("Class documents</b> (2 files)", page)
         Assert.Contains(">" & plain & "</a>", page)
         Dim id = FileId(page, named)
+        ' A visitor who is not signed in deletes nothing.
+        Call New Site().GetPage("Teachers/TeachersFileManager.aspx?del_file=" & id)
         Assert.Equal("first file", browser.GetPage("Teachers/TeachersFileManager.aspx?down_file=" & id))
         page = browser.GetPage("Teachers/TeachersFileManager.aspx?del_file=" & id)
         Assert.DoesNotContain(named, page)
