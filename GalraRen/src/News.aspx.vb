@@ -69,7 +69,7 @@ Public Class News
         Dim Action As String = ""
         Dim strAddNewslink As String
         Dim id As String = ""
-        If Not Request.Params("action") Is Nothing Then
+        If Not Request.Params("action") Is Nothing AndAlso Convert.ToString(Session("LoginType")) = "administrator" Then
             Action = Request.Params("action").ToString
             id = Request.Params("id").ToString
             PerformAction(Action, id)

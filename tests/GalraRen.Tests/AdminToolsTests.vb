@@ -29,7 +29,7 @@ Public Class AdminNewsAndSloganTests
     <Fact>
     Public Sub ANewsItemIsAddedAndEditedAndTheNewsListAndTheHomePageShowIt()
         Dim title = Site.Unique("Bake sale ")
-        Dim browser As New Site()
+        Dim browser = LoginTests.LogIn("admin", "admin")
         Dim id = AddNews(browser, title)
         Try
             Assert.Contains("01/15/2098", NewsRow(browser.LastPage, id))
@@ -55,7 +55,7 @@ Public Class AdminNewsAndSloganTests
     <Fact>
     Public Sub ANewsItemIsDisabledEnabledAndDeletedFromTheNewsList()
         Dim title = Site.Unique("Car wash ")
-        Dim browser As New Site()
+        Dim browser = LoginTests.LogIn("admin", "admin")
         Dim id = AddNews(browser, title)
         Assert.Contains("action=disable&id=" & id & "'>Disable</a>", NewsRow(browser.LastPage, id))
 
@@ -65,6 +65,8 @@ Public Class AdminNewsAndSloganTests
         Assert.Contains("action=disable&id=" & id & "'>Disable</a>", NewsRow(browser.GetPage("admins/News.aspx?action=enable&id=" & id), id))
         Assert.Contains(">" & title & "</a>", New Site().GetPage("default.aspx"))
 
+        ' Only a signed-in admin's link acts.
+        Assert.Contains("<b>" & title & "</b>", New Site().GetPage("admins/News.aspx?action=delete&id=" & id))
         Assert.DoesNotContain(title, browser.GetPage("admins/News.aspx?action=delete&id=" & id))
         Assert.Equal("0", Site.Sql("SELECT COUNT(*) FROM as_News WHERE ID = " & id).Trim())
     End Sub

@@ -8,7 +8,7 @@ Imports Xunit
 Public Class PublicPagesTests
     <Fact>
     Public Sub TheHomePagesShowTitleSloganAndTheFourNewestHomeNews()
-        Dim admin As New Site()
+        Dim admin = LoginTests.LogIn("admin", "admin")
         Dim mark = Site.Unique("n")
         Dim longTitle = mark & " " & New String("x"c, 60)
         ' Five home items, newer than any other news; a newer church item and a newer disabled one.
