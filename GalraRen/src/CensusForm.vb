@@ -285,9 +285,11 @@ Public MustInherit Class CensusForm
             End With
             If conNews.State = ConnectionState.Open Then conNews.Close()
         Catch ex As Exception
-            ' Any failure shows the exception text and ends the click without raising CensusAdded.
+            ' Any failure goes to the trace and ends the click with CensusError, not CensusAdded.
             ' No transaction wraps the inserts, so rows already written before the failure remain.
-            Response.Write(ex.ToString())
+            Trace.Warn("btnSave_Click", "The census could not be saved.", ex)
+            If conNews.State = ConnectionState.Open Then conNews.Close()
+            RaiseEvent CensusError()
             Return
         End Try
 

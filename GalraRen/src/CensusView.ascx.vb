@@ -87,13 +87,13 @@ Public MustInherit Class CensusView
             lblTalent1.Text = Server.HtmlEncode(dr("Talents1"))
             lblTalent2.Text = Server.HtmlEncode(dr("Talents2"))
 
-            ' When the flag is false, both graduate labels keep their markup text.
-            If dr("GalraRenGraduate1") Then
+            ' When the flag is false or has no value, both graduate labels keep their markup text.
+            If Not IsDBNull(dr("GalraRenGraduate1")) AndAlso dr("GalraRenGraduate1") Then
                 lblGraduate1.Text = "Yes"
                 lblYrGraduate1.Text = Server.HtmlEncode(dr("GraduateDate1"))
             End If
 
-            If dr("GalraRenGraduate2") Then
+            If Not IsDBNull(dr("GalraRenGraduate2")) AndAlso dr("GalraRenGraduate2") Then
                 lblGraduate2.Text = "Yes"
                 lblYrGraduate2.Text = Server.HtmlEncode(dr("GraduateDate2"))
             End If

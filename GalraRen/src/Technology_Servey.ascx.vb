@@ -162,7 +162,7 @@ Public Class Technology_Servey
                 sRecomm = txtrecomendation.Text
                 ' Double quotes become single quotes before saving. This swaps one character
                 ' for one, so the length check below sees the same length.
-                sRecomm = Replace(sRecomm, """", "'")
+                sRecomm = sRecomm.Replace("""", "'")
                 Dim ilen As Integer = sRecomm.Length
                 ' Keeps the stored text within the 200 declared for @Question5; for example, a
                 ' 250-character entry keeps its first 200 characters.
@@ -178,14 +178,13 @@ Public Class Technology_Servey
                 .Connection = Connection
                 .CommandType = CommandType.Text
                 If Connection.State = ConnectionState.Closed Then Connection.Open()
-                ' A failed insert is caught here, so the admin lookup and the notification
-                ' mail still run, and ServeyError is not raised.
+                ' A failed insert is thrown on to the outer Catch, which raises ServeyError.
                 Try
                     ' The INSERT returns no result set, so ExecuteScalar gives Nothing and
                     ' CType turns it into 0.
                     i = CType(.ExecuteScalar(), Integer)
                 Catch Exp As Exception
-                    Response.Write(e)
+                    Throw
                 End Try
             End With
 
@@ -203,7 +202,7 @@ Public Class Technology_Servey
                 popupMailAddress = CType(.ExecuteScalar, String)
             End With
         Catch ex As Exception
-            Response.Write(ex.ToString)
+            Trace.Warn("btnPostServey_Click", "The survey could not be saved.", ex)
             If Connection.State = ConnectionState.Open Then
                 Connection.Close()
             End If

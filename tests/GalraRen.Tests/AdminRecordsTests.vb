@@ -30,6 +30,9 @@ Public Class AdminRecordsTests
             Assert.Equal(shown.Item2, Label(page, shown.Item1))
         Next
         Assert.StartsWith("We have left", Label(page, "lblLeftTitle"))
+        ' A graduate flag with no value is not a Yes.
+        Site.Sql("UPDATE as_Census SET GalraRenGraduate2 = NULL WHERE ID = " & id)
+        Assert.Equal("No", Label(New Site().GetPage("admins/ViewCensus.aspx?ID=" & id), "lblGraduate2"))
     End Sub
 
     <Fact>
@@ -110,12 +113,19 @@ Public Class AdminRecordsTests
         Dim name = "Zzz" & DateTime.UtcNow.ToString("yyyyMMddHHmmssfff")
         Dim visitor As New Site()
         visitor.GetPage("Technology_Servey.aspx")
+        ' A survey with a question left unanswered is not saved, and no error text shows.
+        Dim page = visitor.Click("Servey1$btnPostServey", New Dictionary(Of String, String) From {{"Servey1$txtFirstName", "Tom"}, {"Servey1$txtLastName", name}})
+        Assert.Contains("Your survey was not saved.", page)
+        Assert.DoesNotContain("Exception", page)
+        ' One without a recommendation is saved.
+        Assert.Contains("your survey was saved", visitor.Click("Servey1$btnPostServey", New Dictionary(Of String, String) From {
+            {"Servey1$txtFirstName", "Ann"}, {"Servey1$txtLastName", "Aaa" & name}, {"Servey1$Q1", "rdbQ11"}, {"Servey1$Q2", "rdbQ21"}, {"Servey1$Q3", "rdbQ31"}, {"Servey1$Q4", "rdbQ41"}}))
         Assert.Contains("your survey was saved", visitor.Click("Servey1$btnPostServey", New Dictionary(Of String, String) From {
             {"Servey1$txtFirstName", "Tom"}, {"Servey1$txtLastName", name}, {"Servey1$Q1", "rdbQ12"}, {"Servey1$Q2", "rdbQ21"},
             {"Servey1$Q3", "rdbQ33"}, {"Servey1$Q4", "rdbQ43"}, {"Servey1$txtrecomendation", "More laptops, please"}}))
 
         Dim admin As New Site()
-        Dim page = admin.GetPage("admins/MgrTechnologyServey.aspx")
+        page = admin.GetPage("admins/MgrTechnologyServey.aspx")
         ' The summary shows each answer's count and its share of all entries.
         Dim total = CInt(Site.Sql("SELECT COUNT(*) FROM as_Technology_Servey"))
         Dim expected = String.Join("<br />", {"Must have", "Nice to have", "Unnecessary", "Undecided"}.Select(Function(answer)
