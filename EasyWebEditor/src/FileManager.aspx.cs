@@ -447,7 +447,7 @@ namespace EasyWebEditor
 				StartupScript.Append("else \n");
 				StartupScript.Append("{\n");
 				StartupScript.Append("  var vCallerDocument = window.opener.document;\n  var vItem;\n");
-				StartupScript.Append("  vItem = vCallerDocument.getElementById('"+Request.QueryString["TextBoxID"]+"');\n");
+				StartupScript.Append("  vItem = vCallerDocument.getElementById('"+JsEscape(Request.QueryString["TextBoxID"])+"');\n");
 				StartupScript.Append("  vItem.value = '"+JsEscape(FileName)+"';\n");
 				StartupScript.Append("}\n");
 				StartupScript.Append("window.close();\n");

@@ -95,6 +95,7 @@ namespace Tourny.Tourny{
 			}
 			catch(Exception ex)
 			{
+				con.Close();
 				Response.Write(ex.ToString());
 			}
 		}
