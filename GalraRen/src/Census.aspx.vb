@@ -66,6 +66,10 @@ Public Class CensusPage
     Protected WithEvents btnSave As System.Web.UI.WebControls.Button
     Protected WithEvents txtSchool5 As System.Web.UI.WebControls.TextBox
 
+    ' Shared by the save's commands, and closed in Page_Unload, since a failed insert or mail send
+    ' leaves the handler early.
+    Private cnn As New SqlConnection(System.Configuration.ConfigurationSettings.AppSettings("sConnection"))
+
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
     End Sub
@@ -77,7 +81,6 @@ Public Class CensusPage
     Private Sub btnSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSave.Click
         Dim cmdInsert As New SqlCommand
         Dim cmdChild As New SqlCommand
-        Dim cnn As New SqlConnection(System.Configuration.ConfigurationSettings.AppSettings("sConnection"))
         Dim CensusID As Integer
 
         With cmdInsert
@@ -103,9 +106,8 @@ Public Class CensusPage
             ' anything is written. The item value must be text CBool accepts, such as "True",
             ' "False" or a number.
             .Parameters("@GalraRenGraduate1").Value = CBool(rblGraduate1.SelectedItem.Value)
-            .Parameters.Add("@GraduateDate1", SqlDbType.Int, 4)
-            ' The year text is converted to Int when the command runs. An empty or non-numeric
-            ' year makes ExecuteScalar throw, so no census row is written.
+            ' The year is kept as text, as the column holds it, so it may be left empty.
+            .Parameters.Add("@GraduateDate1", SqlDbType.VarChar, 255)
             .Parameters("@GraduateDate1").Value = txtYrGraduate1.Text
             .Parameters.Add("@MaritalStatus1", SqlDbType.VarChar, 50)
             .Parameters("@MaritalStatus1").Value = txtMarital1.Text
@@ -125,7 +127,7 @@ Public Class CensusPage
             .Parameters("@Talents2").Value = txtTalent2.Text
             .Parameters.Add("@GalraRenGraduate2", SqlDbType.Bit, 1)
             .Parameters("@GalraRenGraduate2").Value = CBool(rblGraduate2.SelectedItem.Value)
-            .Parameters.Add("@GraduateDate2", SqlDbType.Int, 4)
+            .Parameters.Add("@GraduateDate2", SqlDbType.VarChar, 255)
             .Parameters("@GraduateDate2").Value = txtYrGraduate2.Text
             .Parameters.Add("@MaritalStatus2", SqlDbType.VarChar, 50)
             .Parameters("@MaritalStatus2").Value = txtMarital2.Text
@@ -165,34 +167,33 @@ Public Class CensusPage
             ' untrimmed.
             If txtChild1.Text.Trim.Length > 0 Then
                 .Parameters("@ChildName").Value = txtChild1.Text
-                ' The age text is converted to Int when the command runs. An empty or non-numeric
-                ' age throws there. The census row and any earlier child rows stay saved, because
-                ' no transaction wraps these inserts.
-                .Parameters("@Age").Value = txtAge1.Text
+                ' Val reads only the leading number, so "12 years" gives 12, and an empty or
+                ' non-numeric age gives 0.
+                .Parameters("@Age").Value = CInt(Val(txtAge1.Text))
                 .Parameters("@School").Value = txtSchool1.Text
                 .ExecuteNonQuery()
             End If
             If txtChild2.Text.Trim.Length > 0 Then
                 .Parameters("@ChildName").Value = txtChild2.Text
-                .Parameters("@Age").Value = txtAge2.Text
+                .Parameters("@Age").Value = CInt(Val(txtAge2.Text))
                 .Parameters("@School").Value = txtSchool2.Text
                 .ExecuteNonQuery()
             End If
             If txtChild3.Text.Trim.Length > 0 Then
                 .Parameters("@ChildName").Value = txtChild3.Text
-                .Parameters("@Age").Value = txtAge3.Text
+                .Parameters("@Age").Value = CInt(Val(txtAge3.Text))
                 .Parameters("@School").Value = txtSchool3.Text
                 .ExecuteNonQuery()
             End If
             If txtChild4.Text.Trim.Length > 0 Then
                 .Parameters("@ChildName").Value = txtChild4.Text
-                .Parameters("@Age").Value = txtAge4.Text
+                .Parameters("@Age").Value = CInt(Val(txtAge4.Text))
                 .Parameters("@School").Value = txtSchool4.Text
                 .ExecuteNonQuery()
             End If
             If txtChild5.Text.Trim.Length > 0 Then
                 .Parameters("@ChildName").Value = txtChild5.Text
-                .Parameters("@Age").Value = txtAge5.Text
+                .Parameters("@Age").Value = CInt(Val(txtAge5.Text))
                 .Parameters("@School").Value = txtSchool5.Text
                 .ExecuteNonQuery()
             End If
@@ -230,6 +231,10 @@ Public Class CensusPage
 
         ' A state of 1 is ConnectionState.Open.
         If cnn.State = 1 Then cnn.Close()
+    End Sub
+
+    Private Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        If cnn.State = ConnectionState.Open Then cnn.Close()
     End Sub
     
 End Class

@@ -31,6 +31,14 @@ Public Class PublicFormsTests
         ' A child without a name is left out.
         Assert.Equal("Tom" & vbTab & "7" & vbTab & "GalraRen", Site.Sql("SELECT ChildName, Age, School FROM as_Children c JOIN as_Census p ON p.ID = c.CensusID WHERE p.LName = '" & name & "'").Trim())
         AssertMailed("census@localhost", "filled by <B> " & name & " </b>")
+
+        ' One person alone, with no year of graduation, and a child without an age.
+        Dim alone = Site.Unique("Census")
+        Submit("Census.aspx", "", "btnSave", New Dictionary(Of String, String) From {
+            {"txtLName", alone}, {"txtFName1", "Cy"}, {"rblGraduate1", "False"}, {"rblGraduate2", "False"}, {"txtChild1", "Sue"}, {"txtAge1", ""}, {"rblRemove", "False"}})
+        Assert.Equal("Cy||", Site.Sql("SELECT CONCAT(FName1, '|', GraduateDate1, '|', GraduateDate2) FROM as_Census WHERE LName = '" & alone & "'").Trim())
+        Assert.Equal("Sue" & vbTab & "0", Site.Sql("SELECT ChildName, Age FROM as_Children c JOIN as_Census p ON p.ID = c.CensusID WHERE p.LName = '" & alone & "'").Trim())
+        AssertMailed("census@localhost", "filled by <B> " & alone & " </b>")
     End Sub
 
     <Fact>
