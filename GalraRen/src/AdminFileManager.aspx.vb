@@ -282,6 +282,9 @@ Public Class AdminFileManager
     End Sub
 
     'upload files
+    ' Set when an upload is refused or fails, so the page stays to show why.
+    Private uploadFailed As Boolean
+
     Private Sub upload_files_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles upload_files.Click
         Dim splitfile As Array
 
@@ -322,7 +325,7 @@ Public Class AdminFileManager
             upload_file(display_name5.Text, uploadedFile5.PostedFile, Int32.Parse(dirid.SelectedItem.Value), Int32.Parse(Session("ClassPageID").ToString), splitfile(splitfile.Length - 1))
         End If
 
-        Response.Redirect("AdminFileManager.aspx")
+        If Not uploadFailed Then Response.Redirect("AdminFileManager.aspx")
 
     End Sub
 
@@ -341,6 +344,7 @@ Public Class AdminFileManager
                 fileName = System.IO.Path.GetFileName(postedFile.FileName)
                 If add_files.IsServerExecutable(fileName) Then
                     Response.Write("File type not allowed: " & HttpUtility.HtmlEncode(fileName))
+                    uploadFailed = True
                     Exit Sub
                 End If
                 postedFile.SaveAs(filePath + fileName)
@@ -348,6 +352,7 @@ Public Class AdminFileManager
                 save_file(name, dirid, classid, actualname)
             Catch exc As Exception
                 Response.Write(exc.ToString())
+                uploadFailed = True
             End Try
         End If
     End Sub
@@ -394,6 +399,7 @@ Public Class AdminFileManager
 
         Catch e As Exception
             Response.Write(e.ToString())
+            uploadFailed = True
         End Try
     End Sub
 

@@ -379,6 +379,7 @@ Public Class ClassCalender
                 upload_file(Me.display_name1.Text, Me.uploadedFile1.PostedFile, Integer.Parse(dirDataReader("id")), Integer.Parse(Session.Item("ClassPageID").ToString), splitstr(splitstr.Length - 1))
 
             End If
+            dirDataReader.Close()
 
         End If
     End Sub

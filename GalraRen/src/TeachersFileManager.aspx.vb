@@ -238,6 +238,9 @@ Public Class TeachersFileManager
         End Try
     End Sub
 
+    ' Set when an upload is refused or fails, so the page stays to show why.
+    Private uploadFailed As Boolean
+
     Private Sub upload_files_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles upload_files.Click
         If uploadedFile1.PostedFile.FileName.ToString <> "" Then
             Dim namearr As Array = uploadedFile1.PostedFile.FileName.Split("\")
@@ -269,7 +272,7 @@ Public Class TeachersFileManager
             upload_file(display_name5.Text, uploadedFile5.PostedFile, Integer.Parse(dirid.SelectedItem.Value), Integer.Parse(Session("ClassPageID").ToString), namearr(namearr.Length - 1))
 
         End If
-        Response.Redirect("TeachersFileManager.aspx")
+        If Not uploadFailed Then Response.Redirect("TeachersFileManager.aspx")
     End Sub
 
 
@@ -291,6 +294,7 @@ Public Class TeachersFileManager
                 fileName = System.IO.Path.GetFileName(postedFile.FileName)
                 If add_files.IsServerExecutable(fileName) Then
                     Response.Write("File type not allowed: " & HttpUtility.HtmlEncode(fileName))
+                    uploadFailed = True
                     Exit Sub
                 End If
 
@@ -299,6 +303,7 @@ Public Class TeachersFileManager
                 save_file(name, dirid, classid, actualname)
             Catch Ex As Exception
                 Response.Write(Ex.ToString)
+                uploadFailed = True
             End Try
         End If
     End Sub
@@ -337,6 +342,7 @@ Public Class TeachersFileManager
             objConn.Close()
         Catch ex As Exception
             Response.Write(ex.ToString)
+            uploadFailed = True
         End Try
     End Sub
 

@@ -36,6 +36,9 @@ Public Class add_files
 
 #End Region
 
+    ' Set when an upload is refused or fails, so the page stays to show why.
+    Private uploadFailed As Boolean
+
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
     End Sub
@@ -62,7 +65,7 @@ Public Class add_files
             S = uploadedFile5.PostedFile.FileName.Split("\")
             upload_file(display_name5.Text, uploadedFile5.PostedFile, Integer.Parse(Request.QueryString("id")), Integer.Parse(Session("ClassPageID").ToString), S(S.Length - 1))
         End If
-        Response.Redirect("TeachersFileManager.aspx")
+        If Not uploadFailed Then Response.Redirect("TeachersFileManager.aspx")
     End Sub
 
 #Region "Upload Functions"
@@ -83,12 +86,14 @@ Public Class add_files
                 filename = Path.GetFileName(postedFile.FileName)
                 If IsServerExecutable(filename) Then
                     Response.Write("File type not allowed: " & HttpUtility.HtmlEncode(filename))
+                    uploadFailed = True
                     Exit Sub
                 End If
                 postedFile.SaveAs(savefile & filename)
                 save_file(name, dirid, classid, actualname)
             Catch ex As Exception
                 Response.Write(ex.ToString)
+                uploadFailed = True
             End Try
         End If
     End Sub
@@ -111,6 +116,7 @@ Public Class add_files
             MyCommand.CommandType = CommandType.StoredProcedure
 
             Dim prmFileName As New SqlParameter("@FileName", SqlDbType.VarChar, 50)
+            If filename = "" Then filename = actualname
             prmFileName.Value = filename
             MyCommand.Parameters.Add(prmFileName)
 
@@ -130,6 +136,7 @@ Public Class add_files
             MyCommand.ExecuteNonQuery()
         Catch ex As Exception
             Response.Write(ex.ToString)
+            uploadFailed = True
         Finally
             Myconn.Close()
         End Try

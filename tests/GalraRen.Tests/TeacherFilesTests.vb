@@ -48,9 +48,13 @@ Public Class TeacherFilesTests
         Dim browser = NewTeacher()
         browser.GetPage("Teachers/add_files.aspx?id=" & folderId)
         Dim name = Site.Unique("Doc")
-        Dim page = browser.Upload(New Dictionary(Of String, String) From {{"display_name1", name}, {"upload_files", "Upload"}}, {File("uploadedFile1", "doc.txt", "folder file")})
+        Dim plain = Site.Unique("plain") & ".txt"
+        Dim page = browser.Upload(New Dictionary(Of String, String) From {{"display_name1", name}, {"display_name2", ""}, {"upload_files", "Upload"}},
+            {File("uploadedFile1", "doc.txt", "folder file"), File("uploadedFile2", plain, "second file")})
         Assert.Equal("/Teachers/TeachersFileManager.aspx", browser.LastUrl)
-        Assert.Matches(folder & "</b> \(1 files\)(?:(?!</b>)[\s\S])*>" & name & "</a>", page)
+        Assert.Matches(folder & "</b> \(2 files\)(?:(?!</b>)[\s\S])*>" & name & "</a>", page)
+        ' Without a display name a file is listed under its own name.
+        Assert.Contains(">" & plain & "</a>", page)
         Dim id = FileId(page, name)
         page = browser.GetPage("Teachers/TeachersFileManager.aspx?del_dir=" & folderId)
         Assert.DoesNotContain(folder, page)
